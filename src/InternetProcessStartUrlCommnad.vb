@@ -37,7 +37,7 @@ Public Class InternetProcessStartUrlCommnad
                 If Not String.IsNullOrWhiteSpace(cadena) Then
                     ' Execute only checks for a non-blank string; URI validity is enforced by
                     ' CanExecute alone.
-                    Process.Start(cadena, Nothing)
+                    Process.Start(New ProcessStartInfo(cadena) With {.UseShellExecute = True})
                 End If
             End If
         End If

@@ -44,6 +44,10 @@ Partial Public Class MainWindowTres
     End Sub
 #End Region '/FIN REGION EVENTOS GENERALES DE LA VENTANA
 
+    Private Sub ButtonCancelar_Click(sender As Object, e As RoutedEventArgs) Handles ButtonCancelar.Click
+        Uc_00MainAplicacion.CancelarCarga()
+    End Sub
+
 #Region "Almacenar datos de preferencias"
 
     ''' <summary>
@@ -118,7 +122,7 @@ Partial Public Class MainWindowTres
                 End If
 
                 ficheroIni.WriteValue(nombreSeccion, NameOf(Topmost), Topmost) 'Boolean
-                ficheroIni.WriteValue(nombreSeccion, NameOf(WindowState), WindowState.ToString)
+                ficheroIni.WriteValue(nombreSeccion, NameOf(WindowState), CInt(WindowState))
                 ficheroIni.Flush()
             End Using
             '
@@ -597,22 +601,22 @@ Partial Public Class MainWindowTres
 
 #Region "Manejador para los elementos del menú Música (hiperlinks) "
     Private Sub MenuMusicaKamakawiwo_Click(sender As Object, e As RoutedEventArgs)
-        ' Process.Start with a URL uses shell execution, which is the .NET Framework default,
-        ' so the page opens in the default browser. Any failure is swallowed silently.
+        ' Shell execution, the .NET Framework default, opens the page in the default browser.
+        ' Any failure is swallowed silently.
         Try
-            Process.Start("https://www.youtube.com/watch?v=V1bFr2SWP1I")
+            Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=V1bFr2SWP1I") With {.UseShellExecute = True})
         Catch ex As Exception
         End Try
     End Sub
     Private Sub MenuMusicaEricClapton_Click(sender As Object, e As RoutedEventArgs)
         Try
-            Process.Start("https://www.youtube.com/watch?v=zWI4-uLCosU")
+            Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=zWI4-uLCosU") With {.UseShellExecute = True})
         Catch ex As Exception
         End Try
     End Sub
     Private Sub MenuMusicaCatStevensFatherAndSon_Click(sender As Object, e As RoutedEventArgs)
         Try
-            Process.Start("https://www.youtube.com/watch?v=4vHyzGslkWM")
+            Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=4vHyzGslkWM") With {.UseShellExecute = True})
         Catch ex As Exception
         End Try
     End Sub
@@ -649,7 +653,7 @@ Partial Public Class MainWindowTres
 
             Dim dir As String = ""
             dir = "http://documentacion.example/informatica/herramientas2022/H_FotosRenameImagenes2021-2024/2021_10_27_Renameimagenes2021.html"
-            Process.Start(dir)
+            Process.Start(New ProcessStartInfo(dir) With {.UseShellExecute = True})
 
         Catch ex As Exception
 

@@ -30,8 +30,8 @@ Public Class Uc_00MainAplicacion
     ''' Replaced at the start of each thumbnail load; TokenCancellation is always taken from the
     ''' current source.
     ''' </summary>
-    Private SourceCancellationToken As New Threading.CancellationTokenSource
-    Private TokenCancellation As Threading.CancellationToken = SourceCancellationToken.Token
+    Private SourceCancellationToken As New System.Threading.CancellationTokenSource
+    Private TokenCancellation As System.Threading.CancellationToken = SourceCancellationToken.Token
 
     Private ObjCargador As LayerModelo.ItemUnaImagenCargaDatosDirectorTask = LayerModelo.ItemUnaImagenCargaDatosDirectorTask.CreateNew
 

@@ -167,6 +167,10 @@ Class Uc_02MainAplicacion
         'Task///////////////////////////////////////////////////////////////////////////////////////////////////////<<<<<<<
 
     End Sub
+
+    Friend Sub CancelarCarga()
+        If ObjCargador.IsBusy Then SourceCancellationToken.Cancel()
+    End Sub
 #End Region
 
 #Region "----OpenFolderDialog----"
@@ -183,7 +187,7 @@ Class Uc_02MainAplicacion
     ''' Clears both the collection and the binding so no stale thumbnails remain; Handled stops the
     ''' routed event here.
     ''' </summary>
-    Private Sub ControlBusquedaFicheros_ZBotonBorrarPulsado(sender As Object, e As Windows.RoutedEventArgs) Handles ControlBusquedaFicheros.ZBotonBorrarPulsado
+    Private Sub ControlBusquedaFicheros_ZBotonBorrarPulsado(sender As Object, e As System.Windows.RoutedEventArgs) Handles ControlBusquedaFicheros.ZBotonBorrarPulsado
         coleccionObservable.Clear()
         MyListBoxFotos.ItemsSource = Nothing
         e.Handled = True
@@ -217,7 +221,7 @@ Class Uc_02MainAplicacion
     ''' No se puede borrar una coleccion de WPFListBox directamente en el xmal, sin hacerlo por codigo detraz
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub ControlBusquedaFicheros_ZTextDirectorioChanged(sender As Object, e As Windows.RoutedEventArgs) Handles ControlBusquedaFicheros.ZTextDirectorioChanged
+    Private Sub ControlBusquedaFicheros_ZTextDirectorioChanged(sender As Object, e As System.Windows.RoutedEventArgs) Handles ControlBusquedaFicheros.ZTextDirectorioChanged
         coleccionObservable.Clear()
         MyListBoxFotos.ItemsSource = Nothing
         e.Handled = True
@@ -263,7 +267,7 @@ Class Uc_02MainAplicacion
         args.Handled = True
     End Sub
 
-    Private Sub CheckBoxImagenSeleccionada_Checked(sender As Object, e As Windows.RoutedEventArgs)
+    Private Sub CheckBoxImagenSeleccionada_Checked(sender As Object, e As System.Windows.RoutedEventArgs)
         ' Works on the list's SelectedItem, which is the first selected item, not on the data item
         ' behind the clicked check box; with nothing selected it does nothing.
         Dim item As ItemUnaImagen = CType(MyListBoxFotos.SelectedItem, ItemUnaImagen)
@@ -273,7 +277,7 @@ Class Uc_02MainAplicacion
         e.Handled = True
     End Sub
 
-    Private Sub CheckBoxImagenSeleccionada_Unchecked(sender As Object, e As Windows.RoutedEventArgs)
+    Private Sub CheckBoxImagenSeleccionada_Unchecked(sender As Object, e As System.Windows.RoutedEventArgs)
         Dim item As ItemUnaImagen = CType(MyListBoxFotos.SelectedItem, ItemUnaImagen)
         If item Is Nothing Then Return
         item.IsSelected = False
@@ -290,7 +294,7 @@ Class Uc_02MainAplicacion
     ''' Opens the current selection, not necessarily the thumbnail under the pointer; with nothing
     ''' selected it does nothing.
     ''' </summary>
-    Private Sub Image_MouseDoubleClick(sender As Object, e As Windows.Input.MouseButtonEventArgs)
+    Private Sub Image_MouseDoubleClick(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
         Dim item As ItemUnaImagen = CType(MyListBoxFotos.SelectedItem, ItemUnaImagen)
         If item Is Nothing Then Return
         Using lanzador As New LanzarLinkProcessStartCqs(item.NombreFicheroORIGINAL.FullName)
@@ -339,7 +343,7 @@ Class Uc_02MainAplicacion
     ''' exists; the items are added later into this same collection object, and the total is
     ''' refreshed when the load ends.
     ''' </summary>
-    Private Sub ControlBusquedaFicheros_ZTaskCompletado(sender As Object, e As Windows.RoutedEventArgs) Handles ControlBusquedaFicheros.ZTaskCompletado
+    Private Sub ControlBusquedaFicheros_ZTaskCompletado(sender As Object, e As System.Windows.RoutedEventArgs) Handles ControlBusquedaFicheros.ZTaskCompletado
         AccionProcesoCargaImagenesMiniaturaTask()
         MyListBoxFotos.DataContext = coleccionObservable
         MyListBoxFotos.ItemsSource = Nothing
@@ -401,18 +405,19 @@ Class Uc_02MainAplicacion
 
     Private Sub SetInfoSeleccionados()
         textBoxNumeroImagenesTotales.Text = CStr(coleccionObservable.Count)
+        textBoxNumeroImagenesSeleccionadasListBox.Text = CStr(coleccionObservable.CountTodosLosFicherosSeleccionados())
     End Sub
 
 #End Region
 
 #Region "Ordenar por fechas"
 
-    Private Sub ButtonOrdenarPorFechaCmd_Executed(sender As Object, e As Windows.Input.ExecutedRoutedEventArgs)
+    Private Sub ButtonOrdenarPorFechaCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
         ExecuteOrdenarPorFechas()
         e.Handled = True
     End Sub
 
-    Private Sub ButtonOrdenarPorFechaCmd_CanExecute(sender As Object, e As Windows.Input.CanExecuteRoutedEventArgs)
+    Private Sub ButtonOrdenarPorFechaCmd_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
         e.CanExecute = CanExecuteHayFotosEnElControl()
     End Sub
 
@@ -440,12 +445,12 @@ Class Uc_02MainAplicacion
 
 #Region "Unselect All"
 
-    Private Sub ButtonUnSelecctAllCmd_Executed(sender As Object, e As Windows.Input.ExecutedRoutedEventArgs)
+    Private Sub ButtonUnSelecctAllCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
         UnselectAll()
         e.Handled = True
     End Sub
 
-    Private Sub ButtonUnSelecctAllCmd_CanExecute(sender As Object, e As Windows.Input.CanExecuteRoutedEventArgs)
+    Private Sub ButtonUnSelecctAllCmd_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
         e.CanExecute = CanExecuteHayFotosSeleccionadasEnElControl()
         e.Handled = True
     End Sub
@@ -478,12 +483,12 @@ Class Uc_02MainAplicacion
 
 #Region "---- Seleccionar Todos----"
 
-    Private Sub ButtonSeleccionarTodoCmd_Executed(sender As Object, e As Windows.Input.ExecutedRoutedEventArgs)
+    Private Sub ButtonSeleccionarTodoCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
         ExecuteSelectAll()
         e.Handled = True
     End Sub
 
-    Private Sub ButtonSeleccionarTodoCmd_CanExecute(sender As Object, e As Windows.Input.CanExecuteRoutedEventArgs)
+    Private Sub ButtonSeleccionarTodoCmd_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
         e.CanExecute = CanExecuteHayFotosEnElControl()
         e.Handled = True
     End Sub
@@ -567,7 +572,7 @@ Class Uc_02MainAplicacion
 
 #Region "Boton Cambio de Nombre"
 
-    Private Sub ButtonCambioDeNombreCmd_Executed(sender As Object, e As Windows.Input.ExecutedRoutedEventArgs)
+    Private Sub ButtonCambioDeNombreCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
         ExecuteButtonCambioDeNombre()
         e.Handled = True
     End Sub
@@ -575,7 +580,7 @@ Class Uc_02MainAplicacion
     ''' <summary>
     ''' Renaming is enabled only while at least one item in the collection is selected.
     ''' </summary>
-    Private Sub ButtonCambioDeNombreCmd_CanExecute(sender As Object, e As Windows.Input.CanExecuteRoutedEventArgs)
+    Private Sub ButtonCambioDeNombreCmd_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
         If coleccionObservable.CountTodosLosFicherosSeleccionados() = 0 Then
             e.CanExecute = False
         Else
@@ -593,20 +598,20 @@ Class Uc_02MainAplicacion
     ''' on the first toggle.
     ''' </summary>
     Public Sub ZExpandirContraerBarraBotones()
-        If LineaBotonesTrabajos.Visibility = Windows.Visibility.Visible Then
-            LineaBotonesTrabajos.Visibility = Windows.Visibility.Collapsed
+        If LineaBotonesTrabajos.Visibility = System.Windows.Visibility.Visible Then
+            LineaBotonesTrabajos.Visibility = System.Windows.Visibility.Collapsed
         Else
-            LineaBotonesTrabajos.Visibility = Windows.Visibility.Visible
+            LineaBotonesTrabajos.Visibility = System.Windows.Visibility.Visible
         End If
     End Sub
 
-    Private Sub BotonExpandirBarraBotonesCmd_Executed(sender As Object, e As Windows.Input.ExecutedRoutedEventArgs)
+    Private Sub BotonExpandirBarraBotonesCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
 
         ZExpandirContraerBarraBotones()
         e.Handled = True
     End Sub
 
-    Private Sub BotonExpandirBarraBotonesCmd_CanExecute(sender As Object, e As Windows.Input.CanExecuteRoutedEventArgs)
+    Private Sub BotonExpandirBarraBotonesCmd_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
 
         e.CanExecute = True
         e.Handled = True
@@ -618,19 +623,19 @@ Class Uc_02MainAplicacion
 #Region "----Expandir contraer----"
 
     Public Sub ZExpandirContraerBarraStatus()
-        If GroupBoxConNumeros.Visibility = Windows.Visibility.Visible Then
-            GroupBoxConNumeros.Visibility = Windows.Visibility.Collapsed
+        If GroupBoxConNumeros.Visibility = System.Windows.Visibility.Visible Then
+            GroupBoxConNumeros.Visibility = System.Windows.Visibility.Collapsed
         Else
-            GroupBoxConNumeros.Visibility = Windows.Visibility.Visible
+            GroupBoxConNumeros.Visibility = System.Windows.Visibility.Visible
         End If
     End Sub
 
-    Private Sub BotonExpandirBarraStatusCmd_Executed(sender As Object, e As Windows.Input.ExecutedRoutedEventArgs)
+    Private Sub BotonExpandirBarraStatusCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
         ZExpandirContraerBarraStatus()
         e.Handled = True
     End Sub
 
-    Private Sub BotonExpandirBarraStatusCmd_CanExecute(sender As Object, e As Windows.Input.CanExecuteRoutedEventArgs)
+    Private Sub BotonExpandirBarraStatusCmd_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
         e.CanExecute = True
         e.Handled = True
     End Sub
@@ -663,24 +668,24 @@ Class Uc_02MainAplicacion
                 Dim barraBotones As Integer = ini.GetInt32(seccion, "BarraBotonesExpandirContraer", 0)
                 Select Case barraBotones
                     Case 0
-                        LineaBotonesTrabajos.Visibility = Windows.Visibility.Visible
+                        LineaBotonesTrabajos.Visibility = System.Windows.Visibility.Visible
                     Case 1
-                        LineaBotonesTrabajos.Visibility = Windows.Visibility.Hidden
+                        LineaBotonesTrabajos.Visibility = System.Windows.Visibility.Hidden
                     Case 2
-                        LineaBotonesTrabajos.Visibility = Windows.Visibility.Collapsed
+                        LineaBotonesTrabajos.Visibility = System.Windows.Visibility.Collapsed
                     Case Else
-                        LineaBotonesTrabajos.Visibility = Windows.Visibility.Visible
+                        LineaBotonesTrabajos.Visibility = System.Windows.Visibility.Visible
                 End Select
                 Dim barraEstado As Integer = ini.GetInt32(seccion, "BarraEstadoExpandirContraer", 0)
                 Select Case barraEstado
                     Case 0
-                        GroupBoxConNumeros.Visibility = Windows.Visibility.Visible
+                        GroupBoxConNumeros.Visibility = System.Windows.Visibility.Visible
                     Case 1
-                        GroupBoxConNumeros.Visibility = Windows.Visibility.Hidden
+                        GroupBoxConNumeros.Visibility = System.Windows.Visibility.Hidden
                     Case 2
-                        GroupBoxConNumeros.Visibility = Windows.Visibility.Collapsed
+                        GroupBoxConNumeros.Visibility = System.Windows.Visibility.Collapsed
                     Case Else
-                        GroupBoxConNumeros.Visibility = Windows.Visibility.Visible
+                        GroupBoxConNumeros.Visibility = System.Windows.Visibility.Visible
                 End Select
             End Using
         Catch ex As Exception
@@ -710,22 +715,22 @@ Class Uc_02MainAplicacion
                 ini.WriteValue(seccion, "ComboBoxOrdenarPor", ComboBoxOrdenarPor1.ZTextoSelectedItem)
                 ini.WriteValue(seccion, "ComboBoxOrdenacionAscendente", ComboBoxOrdenacionAscendente1.ZTextoSelectedItem)
                 Select Case LineaBotonesTrabajos.Visibility
-                    Case Windows.Visibility.Visible
+                    Case System.Windows.Visibility.Visible
                         barraBotones = 0
-                    Case Windows.Visibility.Hidden
+                    Case System.Windows.Visibility.Hidden
                         barraBotones = 1
-                    Case Windows.Visibility.Collapsed
+                    Case System.Windows.Visibility.Collapsed
                         barraBotones = 2
                 End Select
                 ini.WriteValue(seccion, "BarraBotonesExpandirContraer", barraBotones)
                 ' The Info keys store the readable name only; reading uses the numeric keys.
                 ini.WriteValue(seccion, "BarraBotonesExpandirContraerInfo", LineaBotonesTrabajos.Visibility.ToString())
                 Select Case GroupBoxConNumeros.Visibility
-                    Case Windows.Visibility.Visible
+                    Case System.Windows.Visibility.Visible
                         barraEstado = 0
-                    Case Windows.Visibility.Hidden
+                    Case System.Windows.Visibility.Hidden
                         barraEstado = 1
-                    Case Windows.Visibility.Collapsed
+                    Case System.Windows.Visibility.Collapsed
                         barraEstado = 2
                 End Select
                 ini.WriteValue(seccion, "BarraEstadoExpandirContraer", barraEstado)

@@ -118,7 +118,7 @@ Public Class WindowHerramientaCambioNombreDialog
                     inif.WriteValue(sectionName, "Height", RestoreBounds.Height)
                 End If
                 inif.WriteValue(sectionName, "Topmost", Topmost)
-                inif.WriteValue(sectionName, "WindowState", WindowState.ToString)
+                inif.WriteValue(sectionName, "WindowState", CInt(WindowState))
                 ' Flush is called inside the Using so values are written before the file object is
                 ' disposed.
                 inif.Flush()
