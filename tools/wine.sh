@@ -9,6 +9,8 @@ proj=$(realpath "$1"); shift
 name=$(basename "${proj%.*}")
 out=${WINE_OUT:-/tmp/wine-out/$name}
 export WINEPREFIX=${WINEPREFIX:-${HOME:-/root}/.wine-hrename} WINEARCH=win64 WINEDEBUG=-all
+# .NET's W^X double mapping breaks under Wine: finalizing dynamic methods crashes the runtime.
+export DOTNET_EnableWriteXorExecute=0
 WINE=/usr/lib/wine/wine64 WINESERVER=/usr/lib/wine/wineserver64
 log() { echo "[wine.sh ${SECONDS}s] $*" >&2; }
 
