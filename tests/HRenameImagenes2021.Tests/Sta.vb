@@ -37,3 +37,38 @@ Friend Module Sta
     End Sub
 
 End Module
+
+''' <summary>Folders of photos that the tests write.</summary>
+Friend Module Ficheros
+
+    ''' <summary>A new folder holding the named files: small JPEGs made with WPF's encoder, and text in any other file.</summary>
+    Friend Function CarpetaConFotos(ParamArray nombres() As String) As DirectoryInfo
+        Dim carpeta = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "HRename_" & Guid.NewGuid().ToString("N")))
+        For Each nombre In nombres
+            Dim ruta = Path.Combine(carpeta.FullName, nombre)
+            If nombre.EndsWith(".jpg") Then
+                Dim codificador As New JpegBitmapEncoder()
+                codificador.Frames.Add(BitmapFrame.Create(BitmapSource.Create(64, 48, 96, 96, PixelFormats.Gray8, Nothing, New Byte(64 * 48 - 1) {}, 64)))
+                Using fichero = File.Create(ruta)
+                    codificador.Save(fichero)
+                End Using
+            Else
+                File.WriteAllText(ruta, "no es una imagen")
+            End If
+        Next
+        Return carpeta
+    End Function
+
+    ''' <summary>Waits, letting the STA thread work, until the condition (checked on that thread) holds.</summary>
+    Friend Sub Esperar(condicion As Func(Of Boolean))
+        Dim limite = Date.Now.AddSeconds(60)
+        Dim cumplida = False
+        Do
+            Sta.Run(Sub() cumplida = condicion())
+            If cumplida Then Return
+            Threading.Thread.Sleep(100)
+        Loop While Date.Now < limite
+        Throw New TimeoutException("La condición no se ha cumplido")
+    End Sub
+
+End Module
