@@ -20,7 +20,7 @@ Public Class WpfMenuAyuda
     Private Sub Lanzar(programa As String, Optional argumentos As String = "")
         Try
             Process.Start(New ProcessStartInfo(programa, argumentos) With {.UseShellExecute = True})
-        Catch ex As Exception When TypeOf ex Is Win32Exception OrElse TypeOf ex Is InvalidOperationException
+        Catch ex As Win32Exception
             MessageBox.Show(ventana, $"No se ha podido abrir [{programa}]{Environment.NewLine}{ex.Message}", ventana.Title, MessageBoxButton.OK, MessageBoxImage.Warning)
         End Try
     End Sub
@@ -70,15 +70,12 @@ Public Class WpfMenuAyuda
     End Sub
 
     ''' <summary>The program's description and version, shown in a message window.</summary>
-    Public Function TextoAcercaDe() As String
-        Using version As New Util.Menus.GetVersionInfo(ventana.Title)
-            Return version.GetNombreVersionFechaCompilacion & Environment.NewLine & Util.Menus.TextoDescripcionAplicacion.GetDescripcion()
-        End Using
-    End Function
-
     Public Sub AccionMenuAyudaAcercaDe()
-        Dim acercaDe As New WindowMuestraMensaje With {.ZCabecera = "Acerca de", .ZMensaje = TextoAcercaDe(), .Owner = ventana}
-        acercaDe.ShowDialog()
+        Using version As New Util.Menus.GetVersionInfo(ventana.Title)
+            Dim texto = version.GetNombreVersionFechaCompilacion & Environment.NewLine & Util.Menus.TextoDescripcionAplicacion.GetDescripcion()
+            Dim acercaDe As New WindowMuestraMensaje With {.ZCabecera = "Acerca de", .ZMensaje = texto, .Owner = ventana}
+            acercaDe.ShowDialog()
+        End Using
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -23,6 +23,7 @@ Public Class ArranqueTests
                     Assert.Equal(480.0, ventana.Height)
                     Assert.True(ventana.Topmost)
                     Assert.Equal(WindowState.Maximized, ventana.WindowState)
+                    ventana.Show()
                     ventana.Close()
                 End Sub)
     End Sub

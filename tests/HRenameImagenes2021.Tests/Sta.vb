@@ -1,6 +1,9 @@
 Imports System.Threading
 Imports System.Windows.Threading
 
+' Every WPF test runs on the one STA thread, and several share the program's INI file.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs test code on one STA thread with a running dispatcher and the program's own Application,
 ''' as the program runs its windows.
@@ -10,6 +13,8 @@ Friend Module Sta
     Private ReadOnly despachador As Dispatcher = Arrancar()
 
     Private Function Arrancar() As Dispatcher
+        ' Each run starts, as a first start does, with no settings file.
+        File.Delete(New Dll_Wpf_UC_Libreria_2020.Util.Ini.IniFile("H_RenameImagenes2021").RutaFichero)
         Dim listo As New ManualResetEventSlim()
         Dim resultado As Dispatcher = Nothing
         Dim hilo As New Thread(Sub()

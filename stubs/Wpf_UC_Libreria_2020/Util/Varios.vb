@@ -64,23 +64,33 @@ End Namespace
 
 Namespace Util.Menus
 
+    ''' <summary>The Herramientas menu: system programs and the program's own settings file.</summary>
     Public NotInheritable Class WpfMenuMisHerramientas
         Public Shared Sub AccionMenuHerramientasCalculadora()
-            Process.Start("calc.exe")
+            Lanzar("calc.exe")
         End Sub
 
         Public Shared Sub AccionMenuHerramientasBlokDeNotas()
-            Process.Start("notepad.exe")
+            Lanzar("notepad.exe")
         End Sub
 
         Public Shared Sub AccionMenuHerramientasNavegador()
-            Process.Start(New ProcessStartInfo("about:blank") With {.UseShellExecute = True})
+            Lanzar("about:blank")
         End Sub
 
         ''' <summary>Opens the program's INI file, where its settings live, in Notepad.</summary>
         Public Shared Sub AccionMenuHerramientasOpciones()
             Dim nombre = Reflection.Assembly.GetEntryAssembly().GetName().Name
-            Process.Start("notepad.exe", New Ini.IniFile(nombre).RutaFichero)
+            Lanzar("notepad.exe", New Ini.IniFile(nombre).RutaFichero)
+        End Sub
+
+        ''' <summary>Starts a program or opens a document through the shell; tells the user when it can't.</summary>
+        Private Shared Sub Lanzar(programa As String, Optional argumentos As String = "")
+            Try
+                Process.Start(New ProcessStartInfo(programa, argumentos) With {.UseShellExecute = True})
+            Catch ex As ComponentModel.Win32Exception
+                MessageBox.Show($"No se ha podido abrir [{programa}]{Environment.NewLine}{ex.Message}", "Herramientas", MessageBoxButton.OK, MessageBoxImage.Warning)
+            End Try
         End Sub
     End Class
 
