@@ -1005,7 +1005,8 @@ Public Class Uc_HerramientaCambioNombre
                 Dim objItemUnaImagen_j As ItemUnaImagen = Me.ZColeccionObservableOfItemUnaImagen(j)
 
                 'si los 2 fichero están seleccionados........
-                If objItemUnaImagen_i.IsSelected AndAlso objItemUnaImagen_j.IsSelected Then
+                ' An empty new name is no duplicate: check C below reports it.
+                If objItemUnaImagen_i.IsSelected AndAlso objItemUnaImagen_j.IsSelected AndAlso Not objItemUnaImagen_i.NombreFicheroMODIFICADO.IsEmpty Then
 
 
                     'Ahora le pongo el nombre que me devuelven las funciones privadas de ayuda
