@@ -1,0 +1,215 @@
+Imports System.Windows.Input
+Imports System.Windows.Media
+Imports System.Windows.Threading
+Imports Dll_Wpf_UC_Libreria_2020.Util.Ini
+
+''' <summary>The rename job: compose the new names, preview and validate them, back up, rename on disk.</summary>
+''' <remarks>In the collection "Programa": its tests share the program's INI file and STA thread, so they never run in parallel.</remarks>
+<Collection("Programa")>
+Public Class CambioNombreTests
+
+    Private Const FechaToma As String = "2021-07-13T11:45:02"
+
+    ''' <summary>A new folder holding the given files, each containing its own name.</summary>
+    Private Shared Function Carpeta(ParamArray nombres() As String) As String
+        Dim ruta = Path.Combine(Path.GetTempPath(), "HRename_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(ruta)
+        For Each nombre In nombres
+            File.WriteAllText(Path.Combine(ruta, nombre), nombre)
+        Next
+        Return ruta
+    End Function
+
+    ''' <summary>The folder's .jpg files by name, the first <paramref name="seleccionadas"/> selected.</summary>
+    Private Shared Function Imagenes(ruta As String, seleccionadas As Integer) As ColeccionObservableOfItemUnaImagen
+        Dim coleccion As New ColeccionObservableOfItemUnaImagen
+        For Each fichero In New DirectoryInfo(ruta).GetFiles("*.jpg").OrderBy(Function(f) f.Name)
+            coleccion.Add(New ItemUnaImagen(fichero) With {.IsSelected = coleccion.Count < seleccionadas, .ExifFechaTomaImagen = FechaToma})
+        Next
+        Return coleccion
+    End Function
+
+    Private Shared Iterator Function Descendientes(Of T As DependencyObject)(raiz As DependencyObject) As IEnumerable(Of T)
+        For i = 0 To VisualTreeHelper.GetChildrenCount(raiz) - 1
+            Dim hijo = VisualTreeHelper.GetChild(raiz, i)
+            If TypeOf hijo Is T Then Yield DirectCast(hijo, T)
+            For Each nieto In Descendientes(Of T)(hijo)
+                Yield nieto
+            Next
+        Next
+    End Function
+
+    ''' <summary>The text each row of the list shows on screen.</summary>
+    Private Shared Function TextosVisibles(lista As ItemsControl) As List(Of String)
+        lista.UpdateLayout()
+        Return Enumerable.Range(0, lista.Items.Count).
+            Select(Function(i) Descendientes(Of TextBlock)(lista.ItemContainerGenerator.ContainerFromIndex(i)).First().Text).ToList()
+    End Function
+
+    Private Shared Function PuedeAplicar(control As Uc_HerramientaCambioNombre) As Boolean
+        Return ApplicationCommands.[New].CanExecute(Nothing, control.ButtonAceptar)
+    End Function
+
+    Private Shared Function Mensaje(control As Uc_HerramientaCambioNombre) As String
+        Return CStr(control.LabelDescripcionDeErrores.Content)
+    End Function
+
+    ''' <summary>Own text, sequence number and date taken, joined by underscores, as a user picks them.</summary>
+    Private Shared Sub ElegirViajeSecuenciaFecha(control As Uc_HerramientaCambioNombre)
+        control.ControlAjustesDeFormato.ZcheckBoxFormatoInsertarSubrayado = True
+        control.ControlComboBoxComponerNombreIzquierdo.ZTextoSelectedItem = "Viaje"
+        control.ControlComboBoxComponerNombreCentro.SelectedIndex = 1
+        control.ControlComboBoxComponerNombreDerecho.SelectedIndex = 2
+    End Sub
+
+    <Fact>
+    Public Sub DesdeLaVentanaPrincipal_CopiaRenombraRegistraYRecuerdaLasOpciones()
+        File.Delete(New IniFile("H_RenameImagenes2021").RutaFichero)
+        Dim ruta = Carpeta("a.jpg", "b.jpg", "c.jpg", "d.jpg")
+        Dim copia = Carpeta()
+        Dim vistaPrevia As New List(Of String)
+        Dim enPantalla As New List(Of String)
+        Sta.Run(Sub()
+                    Dim ventana As New MainWindowTres()
+                    ventana.Show()
+                    Dim principal = ventana.Uc_00MainAplicacion
+                    principal.coleccionObservable = Imagenes(ruta, 3)
+                    principal.MyListBoxFotos.ItemsSource = principal.coleccionObservable
+                    Dim fallo As Exception = Nothing
+                    ' The dialog is modal: this runs inside its message loop, once it is idle.
+                    ventana.Dispatcher.BeginInvoke(DispatcherPriority.ApplicationIdle, New Action(
+                        Sub()
+                            Try
+                                Dim control = Application.Current.Windows.OfType(Of WindowHerramientaCambioNombreDialog)().Single().ControlHerramientaCambioNombre
+                                ElegirViajeSecuenciaFecha(control)
+                                control.ControlAjustesDeFormato.ZcheckBoxConservarNumeroSecuencia = True
+                                control.ControlCopiaSeguridad.ZCheckBoxHacerCopiasDeSeguridad = True
+                                control.ControlCopiaSeguridad.ZDirectorioDondeSeHaceLaCopia = copia
+                                vistaPrevia.AddRange(TextosVisibles(control.ListViewListaFicherosConNombreConvertido))
+                                Assert.True(PuedeAplicar(control), Mensaje(control))
+                                ApplicationCommands.[New].Execute(Nothing, control.ButtonAceptar)
+                            Catch ex As Exception
+                                fallo = ex
+                            Finally
+                                For Each abierto In Application.Current.Windows.OfType(Of WindowHerramientaCambioNombreDialog)().ToList()
+                                    If abierto.IsVisible Then abierto.Close()
+                                Next
+                            End Try
+                        End Sub))
+                    principal.ExecuteButtonCambioDeNombre()
+                    If fallo IsNot Nothing Then Throw New Xunit.Sdk.XunitException("En el diálogo: " & fallo.ToString())
+                    principal.MyListBoxFotos.UpdateLayout()
+                    enPantalla.AddRange(Descendientes(Of CheckBox)(principal.MyListBoxFotos).Select(Function(c) CStr(c.Content)))
+                    ventana.Close()
+                End Sub)
+
+        Dim fecha = Date.Parse(FechaToma).ToString("yyyy_MM_dd")
+        Dim nuevos = {$"Viaje_001_{fecha}.jpg", $"Viaje_002_{fecha}.jpg", $"Viaje_003_{fecha}.jpg"}
+        Assert.Equal(nuevos, vistaPrevia)
+        ' On disk: the three selected files carry their new names and contents, the fourth keeps its name.
+        Assert.Equal(nuevos.Append("d.jpg").Order(), Directory.GetFiles(ruta, "*.jpg").Select(AddressOf Path.GetFileName).Order())
+        Assert.Equal({"a.jpg", "b.jpg", "c.jpg"}, nuevos.Select(Function(n) File.ReadAllText(Path.Combine(ruta, n))))
+        Dim informe = File.ReadAllText(Path.Combine(ruta, "InformeProcesoRename.logLandavel"))
+        Assert.All(nuevos, Sub(n) Assert.Contains(Path.Combine(ruta, n), informe))
+        ' The backup holds the originals under their old names, and its own log.
+        Assert.Equal({"a.jpg", "b.jpg", "c.jpg"}, Directory.GetFiles(copia, "*.jpg").Select(AddressOf Path.GetFileName).Order())
+        Assert.All({"a.jpg", "b.jpg", "c.jpg"}, Sub(n) Assert.Equal(n, File.ReadAllText(Path.Combine(copia, n))))
+        Assert.True(File.Exists(Path.Combine(copia, "InformeProcesoCopiaSeguridad.logLandavel")))
+        ' The main window shows the new names.
+        Assert.Equal(nuevos.Append("d.jpg").Order(), enPantalla.Order())
+
+        ' Reopened, the dialog has the choices it was closed with; the sequence goes on from 004.
+        Sta.Run(Sub()
+                    Dim dialogo As New WindowHerramientaCambioNombreDialog()
+                    Dim control = dialogo.ControlHerramientaCambioNombre
+                    Assert.Equal("Viaje", control.ControlComboBoxComponerNombreIzquierdo.Text)
+                    Assert.Equal(1, control.ControlComboBoxComponerNombreCentro.SelectedIndex)
+                    Assert.Equal(2, control.ControlComboBoxComponerNombreDerecho.SelectedIndex)
+                    Assert.True(control.ControlCopiaSeguridad.ZCheckBoxHacerCopiasDeSeguridad)
+                    Assert.Equal(copia, control.ControlCopiaSeguridad.ZDirectorioDondeSeHaceLaCopia)
+                    Assert.Equal("004", control.ControlAjustesDeFormato.ZNumeroDeSecuencia)
+                    dialogo.Close()
+                End Sub)
+    End Sub
+
+    ''' <summary>Builds the dialog on the folder's images, lets <paramref name="preparar"/> set it up, and returns whether Aplicar Cambios is enabled and the message.</summary>
+    Private Shared Function Validar(coleccion As ColeccionObservableOfItemUnaImagen, preparar As Action(Of Uc_HerramientaCambioNombre)) As (Puede As Boolean, Mensaje As String)
+        File.Delete(New IniFile("H_RenameImagenes2021").RutaFichero)
+        Dim resultado As (Puede As Boolean, Mensaje As String) = Nothing
+        Sta.Run(Sub()
+                    ' Not shown: validation needs no screen, and a NUL typed in a shown combo breaks text layout under Wine.
+                    Dim dialogo As New WindowHerramientaCambioNombreDialog With {.ZColeccionObservableOfItemUnaImagen = coleccion}
+                    Dim control = dialogo.ControlHerramientaCambioNombre
+                    preparar(control)
+                    resultado = (PuedeAplicar(control), Mensaje(control))
+                    dialogo.Close()
+                End Sub)
+        Return resultado
+    End Function
+
+    <Fact>
+    Public Sub Validacion_SinProblemas_PermiteAplicar()
+        Dim r = Validar(Imagenes(Carpeta("a.jpg", "b.jpg"), 2), AddressOf ElegirViajeSecuenciaFecha)
+        Assert.True(r.Puede)
+        Assert.Equal("", r.Mensaje)
+    End Sub
+
+    <Fact>
+    Public Sub Validacion_NombreNuevoDuplicado()
+        Dim r = Validar(Imagenes(Carpeta("a.jpg", "b.jpg"), 2),
+                        Sub(c) c.ControlComboBoxComponerNombreIzquierdo.ZTextoSelectedItem = "Viaje")
+        Assert.False(r.Puede)
+        Assert.StartsWith("A) ", r.Mensaje)
+    End Sub
+
+    <Fact>
+    Public Sub Validacion_NombreNuevoIgualAlDeOtraImagen()
+        Dim r = Validar(Imagenes(Carpeta("a.jpg", "b.jpg"), 1),
+                        Sub(c) c.ControlComboBoxComponerNombreIzquierdo.ZTextoSelectedItem = "b")
+        Assert.False(r.Puede)
+        Assert.StartsWith("B) ", r.Mensaje)
+    End Sub
+
+    <Fact>
+    Public Sub Validacion_NombreNuevoYaEnElDisco()
+        Dim ruta = Carpeta("a.jpg", "b.jpg")
+        Dim coleccion = Imagenes(ruta, 2)
+        File.WriteAllText(Path.Combine(ruta, $"Viaje_002_{Date.Parse(FechaToma):yyyy_MM_dd}.jpg"), "")
+        Dim r = Validar(coleccion, AddressOf ElegirViajeSecuenciaFecha)
+        Assert.False(r.Puede)
+        Assert.StartsWith("D) PROBLEMA: Ficheros nuevos", r.Mensaje)
+    End Sub
+
+    <Fact>
+    Public Sub Validacion_NombreNuevoVacio()
+        Dim r = Validar(Imagenes(Carpeta("a.jpg", "b.jpg"), 2),
+                        Sub(c) c.ControlComboBoxComponerNombreIzquierdo.ZTextoSelectedItem = "Via" & ChrW(0) & "je")
+        Assert.False(r.Puede)
+        Assert.StartsWith("C) ", r.Mensaje)
+    End Sub
+
+    <Fact>
+    Public Sub Validacion_CopiaSinCarpeta()
+        Dim r = Validar(Imagenes(Carpeta("a.jpg", "b.jpg"), 2),
+                        Sub(c)
+                            ElegirViajeSecuenciaFecha(c)
+                            c.ControlCopiaSeguridad.ZCheckBoxHacerCopiasDeSeguridad = True
+                        End Sub)
+        Assert.False(r.Puede)
+        Assert.StartsWith("E) ", r.Mensaje)
+    End Sub
+
+    <Fact>
+    Public Sub Validacion_CopiaEnLaMismaCarpeta()
+        Dim ruta = Carpeta("a.jpg", "b.jpg")
+        Dim r = Validar(Imagenes(ruta, 2),
+                        Sub(c)
+                            ElegirViajeSecuenciaFecha(c)
+                            c.ControlCopiaSeguridad.ZCheckBoxHacerCopiasDeSeguridad = True
+                            c.ControlCopiaSeguridad.ZDirectorioDondeSeHaceLaCopia = ruta
+                        End Sub)
+        Assert.False(r.Puede)
+        Assert.StartsWith("D) PROBLEMA: LA RUTA", r.Mensaje)
+    End Sub
+
+End Class
