@@ -1,8 +1,6 @@
 Imports Dll_Wpf_UC_Libreria_2020.Util.Ini
 
 ''' <summary>The start job: the main window opens, and its settings survive a restart.</summary>
-''' <remarks>In the collection "Programa": its tests share the program's INI file and STA thread, so they never run in parallel.</remarks>
-<Collection("Programa")>
 Public Class ArranqueTests
 
     <Fact>

@@ -4,8 +4,6 @@ Imports System.Windows.Threading
 Imports Dll_Wpf_UC_Libreria_2020.Util.Ini
 
 ''' <summary>The rename job: compose the new names, preview and validate them, back up, rename on disk.</summary>
-''' <remarks>In the collection "Programa": its tests share the program's INI file and STA thread, so they never run in parallel.</remarks>
-<Collection("Programa")>
 Public Class CambioNombreTests
 
     Private Const FechaToma As String = "2021-07-13T11:45:02"
