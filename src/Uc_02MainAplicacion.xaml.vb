@@ -268,9 +268,8 @@ Class Uc_02MainAplicacion
     End Sub
 
     Private Sub CheckBoxImagenSeleccionada_Checked(sender As Object, e As System.Windows.RoutedEventArgs)
-        ' Works on the list's SelectedItem, which is the first selected item, not on the data item
-        ' behind the clicked check box; with nothing selected it does nothing.
-        Dim item As ItemUnaImagen = CType(MyListBoxFotos.SelectedItem, ItemUnaImagen)
+        ' Works on the data item behind the clicked check box.
+        Dim item As ItemUnaImagen = CType(CType(sender, FrameworkElement).DataContext, ItemUnaImagen)
         If item Is Nothing Then Return
         item.IsSelected = True
         SetInfoSeleccionados()
@@ -278,7 +277,7 @@ Class Uc_02MainAplicacion
     End Sub
 
     Private Sub CheckBoxImagenSeleccionada_Unchecked(sender As Object, e As System.Windows.RoutedEventArgs)
-        Dim item As ItemUnaImagen = CType(MyListBoxFotos.SelectedItem, ItemUnaImagen)
+        Dim item As ItemUnaImagen = CType(CType(sender, FrameworkElement).DataContext, ItemUnaImagen)
         If item Is Nothing Then Return
         item.IsSelected = False
         SetInfoSeleccionados()
