@@ -33,7 +33,7 @@ Public Class CargaImagenesTests
                 End Sub)
     End Sub
 
-    Private Shared Function Hijo(Of T As DependencyObject)(padre As DependencyObject) As T
+    Friend Shared Function Hijo(Of T As DependencyObject)(padre As DependencyObject) As T
         For i = 0 To VisualTreeHelper.GetChildrenCount(padre) - 1
             Dim nodo = VisualTreeHelper.GetChild(padre, i)
             Dim encontrado = If(TryCast(nodo, T), Hijo(Of T)(nodo))
