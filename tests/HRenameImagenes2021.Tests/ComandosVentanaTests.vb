@@ -3,9 +3,6 @@ Imports Dll_Wpf_UC_Libreria_2020.Util.Controles
 Imports Dll_Wpf_UC_Libreria_2020.Util.Enumeraciones
 Imports Dll_Wpf_UC_Libreria_2020.Util.Ini
 
-' All tests share one STA thread and one INI file, and the windows write that file when they close.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>The main window's commands on loaded photos: select, sort, thumbnail size, copy, bars.</summary>
 Public Class ComandosVentanaTests
 

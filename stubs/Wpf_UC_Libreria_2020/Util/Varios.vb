@@ -44,12 +44,24 @@ Namespace Util.Lanzar
         End Sub
 
         Public Sub Execute()
-            Process.Start(New ProcessStartInfo(link) With {.UseShellExecute = True})
+            Shell.Abrir(link)
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
+
+    ''' <summary>Hands programs, documents and URLs to the shell.</summary>
+    Friend Module Shell
+        ''' <summary>Starts a program or opens a document through the shell; tells the user when it can't.</summary>
+        Friend Sub Abrir(programa As String, Optional argumentos As String = "")
+            Try
+                Process.Start(New ProcessStartInfo(programa, argumentos) With {.UseShellExecute = True})
+            Catch ex As ComponentModel.Win32Exception
+                MessageBox.Show($"No se ha podido abrir [{programa}]{Environment.NewLine}{ex.Message}", "Abrir", MessageBoxButton.OK, MessageBoxImage.Warning)
+            End Try
+        End Sub
+    End Module
 
     Public NotInheritable Class WpfLanzarNotepad
         ''' <summary>Writes the text to a temporary file and opens it in Notepad.</summary>
@@ -67,31 +79,23 @@ Namespace Util.Menus
     ''' <summary>The Herramientas menu: system programs and the program's own settings file.</summary>
     Public NotInheritable Class WpfMenuMisHerramientas
         Public Shared Sub AccionMenuHerramientasCalculadora()
-            Lanzar("calc.exe")
+            Lanzar.Shell.Abrir("calc.exe")
         End Sub
 
         Public Shared Sub AccionMenuHerramientasBlokDeNotas()
-            Lanzar("notepad.exe")
+            Lanzar.Shell.Abrir("notepad.exe")
         End Sub
 
         Public Shared Sub AccionMenuHerramientasNavegador()
-            Lanzar("about:blank")
+            Lanzar.Shell.Abrir("about:blank")
         End Sub
 
         ''' <summary>Opens the program's INI file, where its settings live, in Notepad.</summary>
         Public Shared Sub AccionMenuHerramientasOpciones()
             Dim nombre = Reflection.Assembly.GetEntryAssembly().GetName().Name
-            Lanzar("notepad.exe", New Ini.IniFile(nombre).RutaFichero)
+            Lanzar.Shell.Abrir("notepad.exe", New Ini.IniFile(nombre).RutaFichero)
         End Sub
 
-        ''' <summary>Starts a program or opens a document through the shell; tells the user when it can't.</summary>
-        Private Shared Sub Lanzar(programa As String, Optional argumentos As String = "")
-            Try
-                Process.Start(New ProcessStartInfo(programa, argumentos) With {.UseShellExecute = True})
-            Catch ex As ComponentModel.Win32Exception
-                MessageBox.Show($"No se ha podido abrir [{programa}]{Environment.NewLine}{ex.Message}", "Herramientas", MessageBoxButton.OK, MessageBoxImage.Warning)
-            End Try
-        End Sub
     End Class
 
 End Namespace
