@@ -100,7 +100,7 @@ Namespace Util.Ini
                 Next
                 texto.AppendLine()
             Next
-            File.WriteAllText(RutaFichero, texto.ToString(), New UTF8Encoding(False))
+            File.WriteAllText(RutaFichero, texto.ToString(), New UTF8Encoding(True))
             cambiado = False
         End Sub
 

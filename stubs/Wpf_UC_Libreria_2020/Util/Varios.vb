@@ -57,7 +57,7 @@ Namespace Util.Lanzar
         Friend Sub Abrir(programa As String, Optional argumentos As String = "")
             Try
                 Process.Start(New ProcessStartInfo(programa, argumentos) With {.UseShellExecute = True})
-            Catch ex As ComponentModel.Win32Exception
+            Catch ex As Exception When TypeOf ex Is ComponentModel.Win32Exception OrElse TypeOf ex Is InvalidOperationException
                 MessageBox.Show($"No se ha podido abrir [{programa}]{Environment.NewLine}{ex.Message}", "Abrir", MessageBoxButton.OK, MessageBoxImage.Warning)
             End Try
         End Sub
@@ -86,8 +86,10 @@ Namespace Util.Menus
             Lanzar.Shell.Abrir("notepad.exe")
         End Sub
 
+        ''' <summary>Starts the program the system registers for web pages, with no page.</summary>
         Public Shared Sub AccionMenuHerramientasNavegador()
-            Lanzar.Shell.Abrir("about:blank")
+            Dim orden = CStr(Microsoft.Win32.Registry.GetValue("HKEY_CLASSES_ROOT\http\shell\open\command", String.Empty, String.Empty))
+            Lanzar.Shell.Abrir(If(orden.StartsWith(""""), orden.Split(""""c)(1), orden.Split(" "c)(0)))
         End Sub
 
         ''' <summary>Opens the program's INI file, where its settings live, in Notepad.</summary>
