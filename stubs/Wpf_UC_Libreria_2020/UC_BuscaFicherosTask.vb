@@ -151,7 +151,7 @@ Public Class UC_BuscaFicherosTask
     End Sub
 
     ''' <summary>The files of a folder (and of its subfolders when asked) that the options accept.</summary>
-    Public Shared Function BuscarFicheros(carpeta As DirectoryInfo, opciones As OpcionesDeBusqueda) As List(Of FileInfo)
+    Private Shared Function BuscarFicheros(carpeta As DirectoryInfo, opciones As OpcionesDeBusqueda) As List(Of FileInfo)
         Dim lista As New List(Of FileInfo)
         Dim esRaiz = carpeta.Parent Is Nothing
         If (esRaiz AndAlso Not opciones.PermitirDirectoriosRaizDeUnidades) OrElse

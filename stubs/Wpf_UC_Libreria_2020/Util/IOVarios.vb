@@ -78,13 +78,8 @@ Namespace Util.IO.Varios
     Public Class FileCopyException
         Inherits Exception
 
-        Public ReadOnly Property Original As NombreDeFichero2020
-        Public ReadOnly Property Nuevo As NombreDeFichero2020
-
         Public Sub New(original As NombreDeFichero2020, nuevo As NombreDeFichero2020, mensaje As String, inner As Exception)
-            MyBase.New(mensaje, inner)
-            Me.Original = original
-            Me.Nuevo = nuevo
+            MyBase.New($"{mensaje} [{original?.FullName}] > [{nuevo?.FullName}]", inner)
         End Sub
     End Class
 

@@ -27,7 +27,7 @@ Namespace Util.Log
     Public Class LogSencillo2020
         Implements ILogSencillo2020
 
-        Public ReadOnly Property FicheroLog As FileInfo
+        Private ReadOnly FicheroLog As FileInfo
 
         Public Sub New(nombreRutina As String)
             Me.New(New FileInfo(Path.Combine(AppContext.BaseDirectory, nombreRutina & ".log")))
