@@ -22,6 +22,9 @@ Public Class UC_OpenFolder2021
         panel.Children.Add(boton)
         panel.Children.Add(texto)
         Content = panel
+        ' The content alignments apply to the text, so the box and button fill the control.
+        texto.SetBinding(TextBox.HorizontalContentAlignmentProperty, New Binding(NameOf(HorizontalContentAlignment)) With {.Source = Me})
+        Template = New ControlTemplate(GetType(UC_OpenFolder2021)) With {.VisualTree = New FrameworkElementFactory(GetType(ContentPresenter))}
     End Sub
 
     Public Property ZText As String

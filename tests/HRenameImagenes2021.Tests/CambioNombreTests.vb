@@ -210,4 +210,26 @@ Public Class CambioNombreTests
         Assert.StartsWith("D) PROBLEMA: LA RUTA", r.Mensaje)
     End Sub
 
+    <Fact>
+    Public Sub ListaOriginal_DobleClicTomaElTextoYSuprSacaLaImagen()
+        Dim coleccion = Imagenes(Carpeta("IMG_20210714_playa.jpg", "IMG_20210715_rio.jpg"), 2)
+        Sta.Run(Sub()
+                    Dim dialogo As New WindowHerramientaCambioNombreDialog With {.ZColeccionObservableOfItemUnaImagen = coleccion}
+                    Dim control = dialogo.ControlHerramientaCambioNombre
+                    control.ControlComboBoxComponerNombreIzquierdo.ZTextoSelectedItem = "Viaje"
+                    control.ControlComboBoxComponerNombreCentro.SelectedIndex = 1
+                    dialogo.Show()
+                    Dim lista = control.ListViewListaFicherosOriginales
+                    lista.SelectedIndex = 0
+                    lista.RaiseEvent(New MouseButtonEventArgs(Mouse.PrimaryDevice, 0, MouseButton.Left) With {.RoutedEvent = Control.MouseDoubleClickEvent})
+                    Assert.Equal("playa", control.ControlComboBoxComponerNombreDerecho.ZTextoSelectedItem)
+                    ' Recomposing the names rebuilt the lists and dropped the selection.
+                    lista.SelectedIndex = 0
+                    lista.RaiseEvent(New KeyEventArgs(Keyboard.PrimaryDevice, PresentationSource.FromVisual(lista), 0, Key.Delete) With {.RoutedEvent = Keyboard.KeyDownEvent})
+                    Assert.Equal({"IMG_20210715_rio.jpg"}, lista.Items.Cast(Of ItemUnaImagen).Select(Function(i) i.Name))
+                    Assert.Single(control.ListViewListaFicherosConNombreConvertido.Items)
+                    dialogo.Close()
+                End Sub)
+    End Sub
+
 End Class

@@ -35,6 +35,9 @@ Namespace Util.NomFic
                 Return FullName
             End Get
             Set(value As String)
+                If Not String.IsNullOrEmpty(value) AndAlso Path.GetFileName(value).IndexOfAny(Path.GetInvalidFileNameChars()) >= 0 Then
+                    Throw New ArgumentException($"Nombre de fichero no válido [{value}]", NameOf(value))
+                End If
                 NombreFicheroFileInfo = If(String.IsNullOrEmpty(value), Nothing, New FileInfo(value))
             End Set
         End Property
