@@ -15,7 +15,8 @@ WINE=/usr/lib/wine/wine64 WINESERVER=/usr/lib/wine/wineserver64
 log() { echo "[wine.sh ${SECONDS}s] $*" >&2; }
 
 # 1. Packages
-pkgs=(wine64 wine xvfb xauth libgl1-mesa-dri libglx-mesa0 fonts-wine fonts-liberation fonts-dejavu-core)
+# xdg-utils and feh: the program a double-clicked photo opens in, through Wine's winebrowser
+pkgs=(wine64 wine xvfb xauth libgl1-mesa-dri libglx-mesa0 fonts-wine fonts-liberation fonts-dejavu-core xdg-utils feh)
 missing=()
 for p in "${pkgs[@]}"; do
   dpkg-query -W -f='${Status}' "$p" 2>/dev/null | grep -q 'ok installed' || missing+=("$p")
@@ -56,8 +57,9 @@ if [ -z "${DISPLAY:-}" ]; then
   log "started Xvfb on $DISPLAY"
 fi
 
-# 4. Wine prefix with fonts registered (WPF crashes in text layout without them), once
-marker="$WINEPREFIX/.wine-sh-fonts-done"
+# 4. Wine prefix with fonts registered (WPF crashes in text layout without them) and photos
+#    opened by the system's viewer, as Windows does, once
+marker="$WINEPREFIX/.wine-sh-setup-2"
 if [ ! -f "$marker" ]; then
   log "preparing Wine prefix $WINEPREFIX"
   # no Mono/Gecko install prompts; only here: with mscoree off, .NET IL-only dlls fail to load later
@@ -69,6 +71,8 @@ if [ ! -f "$marker" ]; then
   { printf 'Windows Registry Editor Version 5.00\r\n\r\n'
     printf '[HKEY_LOCAL_MACHINE\\Software\\Microsoft\\Windows NT\\CurrentVersion\\Fonts]\r\n'
     for f in "$fontdir"/*.ttf; do f=$(basename "$f"); printf '"%s (TrueType)"="%s"\r\n' "${f%.ttf}" "$f"; done
+    printf '\r\n[HKEY_CLASSES_ROOT\\imagen.foto\\shell\\open\\command]\r\n@="\\"C:\\\\windows\\\\system32\\\\winebrowser.exe\\" \\"%%1\\""\r\n'
+    for e in jpg jpeg png bmp gif tif tiff; do printf '\r\n[HKEY_CLASSES_ROOT\\.%s]\r\n@="imagen.foto"\r\n' "$e"; done
   } | iconv -f UTF-8 -t UTF-16 >"$WINEPREFIX/drive_c/fonts.reg"
   "$WINE" regedit /S 'C:\fonts.reg' >/dev/null 2>&1
   "$WINESERVER" -w
