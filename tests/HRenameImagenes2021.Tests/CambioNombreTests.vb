@@ -10,8 +10,7 @@ Public Class CambioNombreTests
 
     ''' <summary>A new folder holding the given files, each containing its own name.</summary>
     Private Shared Function Carpeta(ParamArray nombres() As String) As String
-        Dim ruta = Path.Combine(Path.GetTempPath(), "HRename_" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(ruta)
+        Dim ruta = CarpetaNueva().FullName
         For Each nombre In nombres
             File.WriteAllText(Path.Combine(ruta, nombre), nombre)
         Next
@@ -25,16 +24,6 @@ Public Class CambioNombreTests
             coleccion.Add(New ItemUnaImagen(fichero) With {.IsSelected = coleccion.Count < seleccionadas, .ExifFechaTomaImagen = FechaToma})
         Next
         Return coleccion
-    End Function
-
-    Private Shared Iterator Function Descendientes(Of T As DependencyObject)(raiz As DependencyObject) As IEnumerable(Of T)
-        For i = 0 To VisualTreeHelper.GetChildrenCount(raiz) - 1
-            Dim hijo = VisualTreeHelper.GetChild(raiz, i)
-            If TypeOf hijo Is T Then Yield DirectCast(hijo, T)
-            For Each nieto In Descendientes(Of T)(hijo)
-                Yield nieto
-            Next
-        Next
     End Function
 
     ''' <summary>The text each row of the list shows on screen.</summary>
@@ -145,6 +134,13 @@ Public Class CambioNombreTests
         Return resultado
     End Function
 
+    ''' <summary>Validation of the folder's images, set up by <paramref name="preparar"/>, refuses with the message that starts with <paramref name="prefijo"/>.</summary>
+    Private Shared Sub Rechaza(prefijo As String, coleccion As ColeccionObservableOfItemUnaImagen, preparar As Action(Of Uc_HerramientaCambioNombre))
+        Dim r = Validar(coleccion, preparar)
+        Assert.False(r.Puede, prefijo)
+        Assert.StartsWith(prefijo, r.Mensaje)
+    End Sub
+
     <Fact>
     Public Sub Validacion_SinProblemas_PermiteAplicar()
         Dim r = Validar(Imagenes(Carpeta("a.jpg", "b.jpg"), 2), AddressOf ElegirViajeSecuenciaFecha)
@@ -153,65 +149,36 @@ Public Class CambioNombreTests
     End Sub
 
     <Fact>
-    Public Sub Validacion_NombreNuevoDuplicado()
-        Dim r = Validar(Imagenes(Carpeta("a.jpg", "b.jpg"), 2),
-                        Sub(c) c.ControlComboBoxComponerNombreIzquierdo.ZTextoSelectedItem = "Viaje")
-        Assert.False(r.Puede)
-        Assert.StartsWith("A) ", r.Mensaje)
-    End Sub
+    Public Sub Validacion_CadaProblemaMuestraSuMensajeYNoDejaAplicar()
+        ' Duplicated new name; new name equal to another image's; empty name.
+        Rechaza("A) ", Imagenes(Carpeta("a.jpg", "b.jpg"), 2), Sub(c) c.ControlComboBoxComponerNombreIzquierdo.ZTextoSelectedItem = "Viaje")
+        Rechaza("B) ", Imagenes(Carpeta("a.jpg", "b.jpg"), 1), Sub(c) c.ControlComboBoxComponerNombreIzquierdo.ZTextoSelectedItem = "b")
+        Rechaza("C) ", Imagenes(Carpeta("a.jpg", "b.jpg"), 2), Sub(c) c.ControlComboBoxComponerNombreIzquierdo.ZTextoSelectedItem = "Via" & ChrW(0) & "je")
 
-    <Fact>
-    Public Sub Validacion_NombreNuevoIgualAlDeOtraImagen()
-        Dim r = Validar(Imagenes(Carpeta("a.jpg", "b.jpg"), 1),
-                        Sub(c) c.ControlComboBoxComponerNombreIzquierdo.ZTextoSelectedItem = "b")
-        Assert.False(r.Puede)
-        Assert.StartsWith("B) ", r.Mensaje)
-    End Sub
-
-    <Fact>
-    Public Sub Validacion_NombreNuevoYaEnElDisco()
+        ' New name already on disk.
         Dim ruta = Carpeta("a.jpg", "b.jpg")
         Dim coleccion = Imagenes(ruta, 2)
         File.WriteAllText(Path.Combine(ruta, $"Viaje_002_{Date.Parse(FechaToma):yyyy_MM_dd}.jpg"), "")
-        Dim r = Validar(coleccion, AddressOf ElegirViajeSecuenciaFecha)
-        Assert.False(r.Puede)
-        Assert.StartsWith("D) PROBLEMA: Ficheros nuevos", r.Mensaje)
-    End Sub
+        Rechaza("D) PROBLEMA: Ficheros nuevos", coleccion, AddressOf ElegirViajeSecuenciaFecha)
 
-    <Fact>
-    Public Sub Validacion_NombreNuevoVacio()
-        Dim r = Validar(Imagenes(Carpeta("a.jpg", "b.jpg"), 2),
-                        Sub(c) c.ControlComboBoxComponerNombreIzquierdo.ZTextoSelectedItem = "Via" & ChrW(0) & "je")
-        Assert.False(r.Puede)
-        Assert.StartsWith("C) ", r.Mensaje)
-    End Sub
-
-    <Fact>
-    Public Sub Validacion_CopiaSinCarpeta()
-        Dim r = Validar(Imagenes(Carpeta("a.jpg", "b.jpg"), 2),
-                        Sub(c)
-                            ElegirViajeSecuenciaFecha(c)
-                            c.ControlCopiaSeguridad.ZCheckBoxHacerCopiasDeSeguridad = True
-                        End Sub)
-        Assert.False(r.Puede)
-        Assert.StartsWith("E) ", r.Mensaje)
-    End Sub
-
-    <Fact>
-    Public Sub Validacion_CopiaEnLaMismaCarpeta()
-        Dim ruta = Carpeta("a.jpg", "b.jpg")
-        Dim r = Validar(Imagenes(ruta, 2),
-                        Sub(c)
-                            ElegirViajeSecuenciaFecha(c)
-                            c.ControlCopiaSeguridad.ZCheckBoxHacerCopiasDeSeguridad = True
-                            c.ControlCopiaSeguridad.ZDirectorioDondeSeHaceLaCopia = ruta
-                        End Sub)
-        Assert.False(r.Puede)
-        Assert.StartsWith("D) PROBLEMA: LA RUTA", r.Mensaje)
+        ' Backup asked with no folder, or into the images' own folder.
+        Rechaza("E) ", Imagenes(Carpeta("a.jpg", "b.jpg"), 2),
+                Sub(c)
+                    ElegirViajeSecuenciaFecha(c)
+                    c.ControlCopiaSeguridad.ZCheckBoxHacerCopiasDeSeguridad = True
+                End Sub)
+        Dim origen = Carpeta("a.jpg", "b.jpg")
+        Rechaza("D) PROBLEMA: LA RUTA", Imagenes(origen, 2),
+                Sub(c)
+                    ElegirViajeSecuenciaFecha(c)
+                    c.ControlCopiaSeguridad.ZCheckBoxHacerCopiasDeSeguridad = True
+                    c.ControlCopiaSeguridad.ZDirectorioDondeSeHaceLaCopia = origen
+                End Sub)
     End Sub
 
     <Fact>
     Public Sub ListaOriginal_DobleClicTomaElTextoYSuprSacaLaImagen()
+        File.Delete(New IniFile("H_RenameImagenes2021").RutaFichero)
         Dim coleccion = Imagenes(Carpeta("IMG_20210714_playa.jpg", "IMG_20210715_rio.jpg"), 2)
         Sta.Run(Sub()
                     Dim dialogo As New WindowHerramientaCambioNombreDialog With {.ZColeccionObservableOfItemUnaImagen = coleccion}
@@ -219,16 +186,19 @@ Public Class CambioNombreTests
                     control.ControlComboBoxComponerNombreIzquierdo.ZTextoSelectedItem = "Viaje"
                     control.ControlComboBoxComponerNombreCentro.SelectedIndex = 1
                     dialogo.Show()
-                    Dim lista = control.ListViewListaFicherosOriginales
-                    lista.SelectedIndex = 0
-                    lista.RaiseEvent(New MouseButtonEventArgs(Mouse.PrimaryDevice, 0, MouseButton.Left) With {.RoutedEvent = Control.MouseDoubleClickEvent})
-                    Assert.Equal("playa", control.ControlComboBoxComponerNombreDerecho.ZTextoSelectedItem)
-                    ' Recomposing the names rebuilt the lists and dropped the selection.
-                    lista.SelectedIndex = 0
-                    lista.RaiseEvent(New KeyEventArgs(Keyboard.PrimaryDevice, PresentationSource.FromVisual(lista), 0, Key.Delete) With {.RoutedEvent = Keyboard.KeyDownEvent})
-                    Assert.Equal({"IMG_20210715_rio.jpg"}, lista.Items.Cast(Of ItemUnaImagen).Select(Function(i) i.Name))
-                    Assert.Single(control.ListViewListaFicherosConNombreConvertido.Items)
-                    dialogo.Close()
+                    Try
+                        Dim lista = control.ListViewListaFicherosOriginales
+                        lista.SelectedIndex = 0
+                        lista.RaiseEvent(New MouseButtonEventArgs(Mouse.PrimaryDevice, 0, MouseButton.Left) With {.RoutedEvent = Control.MouseDoubleClickEvent})
+                        Assert.Equal("playa", control.ControlComboBoxComponerNombreDerecho.ZTextoSelectedItem)
+                        ' Recomposing the names rebuilt the lists and dropped the selection.
+                        lista.SelectedIndex = 0
+                        lista.RaiseEvent(New KeyEventArgs(Keyboard.PrimaryDevice, PresentationSource.FromVisual(lista), 0, Key.Delete) With {.RoutedEvent = Keyboard.KeyDownEvent})
+                        Assert.Equal({"IMG_20210715_rio.jpg"}, lista.Items.Cast(Of ItemUnaImagen).Select(Function(i) i.Name))
+                        Assert.Single(control.ListViewListaFicherosConNombreConvertido.Items)
+                    Finally
+                        dialogo.Close()
+                    End Try
                 End Sub)
     End Sub
 

@@ -27,20 +27,11 @@ Public Class CargaImagenesTests
                     Dim ventana As New Window With {.Content = vista}
                     ventana.Show()
                     ventana.UpdateLayout()
-                    Dim imagen = Hijo(Of Image)(vista.MyListBoxFotos.ItemContainerGenerator.ContainerFromIndex(0))
+                    Dim imagen = Descendientes(Of Image)(vista.MyListBoxFotos.ItemContainerGenerator.ContainerFromIndex(0)).First()
                     Assert.Same(vista.coleccionObservable(0).ImagenMiniatura, imagen.Source)
                     ventana.Close()
                 End Sub)
     End Sub
-
-    Friend Shared Function Hijo(Of T As DependencyObject)(padre As DependencyObject) As T
-        For i = 0 To VisualTreeHelper.GetChildrenCount(padre) - 1
-            Dim nodo = VisualTreeHelper.GetChild(padre, i)
-            Dim encontrado = If(TryCast(nodo, T), Hijo(Of T)(nodo))
-            If encontrado IsNot Nothing Then Return encontrado
-        Next
-        Return Nothing
-    End Function
 
     <Fact>
     Public Sub Cargador_CancelacionErrorYListaVacia()

@@ -10,7 +10,7 @@ Public Class ComandosVentanaTests
 
     ''' <summary>Four photos, each with its own size and date taken, in neither name, size nor date order.</summary>
     Private Shared Function CuatroFotos() As ColeccionObservableOfItemUnaImagen
-        Dim carpeta = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "HRename_" & Guid.NewGuid().ToString("N")))
+        Dim carpeta = CarpetaNueva()
         Dim coleccion As New ColeccionObservableOfItemUnaImagen()
         For Each dato In {("d.jpg", 100, "2021-01-01T00:00:00"), ("b.jpg", 400, "2022-01-01T00:00:00"),
                           ("a.jpg", 200, "2020-01-01T00:00:00"), ("c.cr2", 300, "2019-01-01T00:00:00")}
@@ -53,7 +53,7 @@ Public Class ComandosVentanaTests
     ''' <summary>The given element inside the tile of the item, once laid out.</summary>
     Private Shared Function EnLaMiniatura(Of T As DependencyObject)(vista As Uc_02MainAplicacion, item As ItemUnaImagen) As T
         vista.UpdateLayout()
-        Return CargaImagenesTests.Hijo(Of T)(vista.MyListBoxFotos.ItemContainerGenerator.ContainerFromItem(item))
+        Return Descendientes(Of T)(vista.MyListBoxFotos.ItemContainerGenerator.ContainerFromItem(item)).FirstOrDefault()
     End Function
 
     <Fact>

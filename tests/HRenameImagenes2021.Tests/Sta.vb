@@ -43,12 +43,17 @@ Friend Module Sta
 
 End Module
 
-''' <summary>Folders of photos that the tests write.</summary>
+''' <summary>Folders of photos that the tests write, and what the windows show of them.</summary>
 Friend Module Ficheros
+
+    ''' <summary>A new empty folder of its own under the temporary folder.</summary>
+    Friend Function CarpetaNueva() As DirectoryInfo
+        Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "HRename_" & Guid.NewGuid().ToString("N")))
+    End Function
 
     ''' <summary>A new folder holding the named files: small JPEGs made with WPF's encoder, and text in any other file.</summary>
     Friend Function CarpetaConFotos(ParamArray nombres() As String) As DirectoryInfo
-        Dim carpeta = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "HRename_" & Guid.NewGuid().ToString("N")))
+        Dim carpeta = CarpetaNueva()
         For Each nombre In nombres
             Dim ruta = Path.Combine(carpeta.FullName, nombre)
             If nombre.EndsWith(".jpg") Then
@@ -62,6 +67,17 @@ Friend Module Ficheros
             End If
         Next
         Return carpeta
+    End Function
+
+    ''' <summary>The elements of type T below the root in the visual tree, depth first.</summary>
+    Friend Iterator Function Descendientes(Of T As DependencyObject)(raiz As DependencyObject) As IEnumerable(Of T)
+        For i = 0 To VisualTreeHelper.GetChildrenCount(raiz) - 1
+            Dim hijo = VisualTreeHelper.GetChild(raiz, i)
+            If TypeOf hijo Is T Then Yield DirectCast(hijo, T)
+            For Each nieto In Descendientes(Of T)(hijo)
+                Yield nieto
+            Next
+        Next
     End Function
 
     ''' <summary>Waits, letting the STA thread work, until the condition (checked on that thread) holds.</summary>
