@@ -1,4 +1,3 @@
-Imports System.ComponentModel
 Imports Dll_Wpf_UC_Libreria_2020
 
 ''' <summary>
@@ -17,12 +16,11 @@ Public Class WpfMenuAyuda
         Me.ventana = ventana
     End Sub
 
-    Private Sub Lanzar(programa As String, Optional argumentos As String = "")
-        Try
-            Process.Start(New ProcessStartInfo(programa, argumentos) With {.UseShellExecute = True})
-        Catch ex As Win32Exception
-            MessageBox.Show(ventana, $"No se ha podido abrir [{programa}]{Environment.NewLine}{ex.Message}", ventana.Title, MessageBoxButton.OK, MessageBoxImage.Warning)
-        End Try
+    ''' <summary>Through the library's shell launcher, which reports a program or page it cannot open.</summary>
+    Private Shared Sub Lanzar(programa As String)
+        Using lanzador As New Dll_Wpf_UC_Libreria_2020.Util.Lanzar.LanzarLinkProcessStartCqs(programa)
+            lanzador.Execute()
+        End Using
     End Sub
 
     Public Sub AccionMenuAyudaWikypedia()
