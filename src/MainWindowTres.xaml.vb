@@ -81,6 +81,7 @@ Partial Public Class MainWindowTres
                 ' This is read outside the Left check, so Topmost is restored even when no
                 ' geometry was saved.
                 Topmost = ficheroIni.GetBoolean(nombreSeccion, NameOf(Topmost), False)
+                MenuVentanaSiempreVisible.IsChecked = Topmost
                 WindowState = ficheroIni.GetInt32(nombreSeccion, NameOf(WindowState), 0)
             End Using
             '

@@ -853,8 +853,10 @@ Public Class Uc_HerramientaCambioNombre
             If objFotoSeleccionada Is Nothing Then Return
 
             ' Removing only clears IsSelected, so the item stays in the collection. Both lists are
-            ' then rebuilt from the selected items, so it vanishes from both.
+            ' then rebuilt from the selected items, so it vanishes from both. Its new name goes back
+            ' to its own, as the update after the rename makes every item's new name its current one.
             objFotoSeleccionada.IsSelected = False
+            objFotoSeleccionada.NombreFicheroMODIFICADO = objFotoSeleccionada.NombreFicheroORIGINAL.Clone
 
 
             '' coloco los nombres de los ficheros nuevos

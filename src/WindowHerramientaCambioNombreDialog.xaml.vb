@@ -21,7 +21,8 @@ Public Class WindowHerramientaCambioNombreDialog
         e.Handled = True
     End Sub
     Private Sub BotonAceptarCmd_Executed(sender As Object, e As ExecutedRoutedEventArgs)
-        AccionAceptar()
+        ' The control's own accept (backup, rename, log) raises ZBotonAceptarPulsado, which closes.
+        ApplicationCommands.[New].Execute(Nothing, ControlHerramientaCambioNombre.ButtonAceptar)
         e.Handled = True
     End Sub
     Private Sub BotonAceptarCmd_CanExecute(sender As Object, e As CanExecuteRoutedEventArgs)

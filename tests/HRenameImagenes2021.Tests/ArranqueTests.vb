@@ -22,6 +22,7 @@ Public Class ArranqueTests
                     Assert.Equal(700.0, ventana.Width)
                     Assert.Equal(480.0, ventana.Height)
                     Assert.True(ventana.Topmost)
+                    Assert.True(ventana.MenuVentanaSiempreVisible.IsChecked)
                     Assert.Equal(WindowState.Maximized, ventana.WindowState)
                     ventana.Show()
                     ventana.Close()

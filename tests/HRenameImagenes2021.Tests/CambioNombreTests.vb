@@ -37,6 +37,12 @@ Public Class CambioNombreTests
         Return ApplicationCommands.[New].CanExecute(Nothing, control.ButtonAceptar)
     End Function
 
+    ''' <summary>Takes the row at <paramref name="indice"/> out of the rename with the Delete key.</summary>
+    Private Shared Sub Suprimir(lista As ListView, indice As Integer)
+        lista.SelectedIndex = indice
+        lista.RaiseEvent(New KeyEventArgs(Keyboard.PrimaryDevice, PresentationSource.FromVisual(lista), 0, Key.Delete) With {.RoutedEvent = Keyboard.KeyDownEvent})
+    End Sub
+
     Private Shared Function Mensaje(control As Uc_HerramientaCambioNombre) As String
         Return CStr(control.LabelDescripcionDeErrores.Content)
     End Function
@@ -60,21 +66,25 @@ Public Class CambioNombreTests
                     Dim ventana As New MainWindowTres()
                     ventana.Show()
                     Dim principal = ventana.Uc_00MainAplicacion
-                    principal.coleccionObservable = Imagenes(ruta, 3)
+                    principal.coleccionObservable = Imagenes(ruta, 4)
                     principal.MyListBoxFotos.ItemsSource = principal.coleccionObservable
                     Dim fallo As Exception = Nothing
                     ' The dialog is modal: this runs inside its message loop, once it is idle.
                     ventana.Dispatcher.BeginInvoke(DispatcherPriority.ApplicationIdle, New Action(
                         Sub()
                             Try
-                                Dim control = Application.Current.Windows.OfType(Of WindowHerramientaCambioNombreDialog)().Single().ControlHerramientaCambioNombre
+                                Dim dialogo = Application.Current.Windows.OfType(Of WindowHerramientaCambioNombreDialog)().Single()
+                                Dim control = dialogo.ControlHerramientaCambioNombre
                                 ElegirViajeSecuenciaFecha(control)
+                                ' d.jpg is taken out after a new name was composed for it.
+                                Suprimir(control.ListViewListaFicherosOriginales, 3)
                                 control.ControlAjustesDeFormato.ZcheckBoxConservarNumeroSecuencia = True
                                 control.ControlCopiaSeguridad.ZCheckBoxHacerCopiasDeSeguridad = True
                                 control.ControlCopiaSeguridad.ZDirectorioDondeSeHaceLaCopia = copia
                                 vistaPrevia.AddRange(TextosVisibles(control.ListViewListaFicherosConNombreConvertido))
                                 Assert.True(PuedeAplicar(control), Mensaje(control))
-                                ApplicationCommands.[New].Execute(Nothing, control.ButtonAceptar)
+                                ' Archivo > Aceptar (Ctrl+S) does what Aplicar Cambios does.
+                                ApplicationCommands.Save.Execute(Nothing, dialogo)
                             Catch ex As Exception
                                 fallo = ex
                             Finally
@@ -86,7 +96,7 @@ Public Class CambioNombreTests
                     principal.ExecuteButtonCambioDeNombre()
                     If fallo IsNot Nothing Then Throw New Xunit.Sdk.XunitException("En el diálogo: " & fallo.ToString())
                     principal.MyListBoxFotos.UpdateLayout()
-                    enPantalla.AddRange(Descendientes(Of CheckBox)(principal.MyListBoxFotos).Select(Function(c) CStr(c.Content)))
+                    enPantalla.AddRange(Descendientes(Of CheckBox)(principal.MyListBoxFotos).Select(Function(c) Descendientes(Of TextBlock)(c).Single().Text))
                     ventana.Close()
                 End Sub)
 
@@ -102,7 +112,7 @@ Public Class CambioNombreTests
         Assert.Equal({"a.jpg", "b.jpg", "c.jpg"}, Directory.GetFiles(copia, "*.jpg").Select(AddressOf Path.GetFileName).Order())
         Assert.All({"a.jpg", "b.jpg", "c.jpg"}, Sub(n) Assert.Equal(n, File.ReadAllText(Path.Combine(copia, n))))
         Assert.True(File.Exists(Path.Combine(copia, "InformeProcesoCopiaSeguridad.logLandavel")))
-        ' The main window shows the new names.
+        ' The main window shows the new names, underscores included, and d.jpg under its own.
         Assert.Equal(nuevos.Append("d.jpg").Order(), enPantalla.Order())
 
         ' Reopened, the dialog has the choices it was closed with; the sequence goes on from 004.
@@ -192,8 +202,7 @@ Public Class CambioNombreTests
                         lista.RaiseEvent(New MouseButtonEventArgs(Mouse.PrimaryDevice, 0, MouseButton.Left) With {.RoutedEvent = Control.MouseDoubleClickEvent})
                         Assert.Equal("playa", control.ControlComboBoxComponerNombreDerecho.ZTextoSelectedItem)
                         ' Recomposing the names rebuilt the lists and dropped the selection.
-                        lista.SelectedIndex = 0
-                        lista.RaiseEvent(New KeyEventArgs(Keyboard.PrimaryDevice, PresentationSource.FromVisual(lista), 0, Key.Delete) With {.RoutedEvent = Keyboard.KeyDownEvent})
+                        Suprimir(lista, 0)
                         Assert.Equal({"IMG_20210715_rio.jpg"}, lista.Items.Cast(Of ItemUnaImagen).Select(Function(i) i.Name))
                         Assert.Single(control.ListViewListaFicherosConNombreConvertido.Items)
                     Finally
