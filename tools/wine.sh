@@ -57,9 +57,12 @@ if [ -z "${DISPLAY:-}" ]; then
   log "started Xvfb on $DISPLAY"
 fi
 
+# xdg-open has no viewer of its own for Canon RAW (.cr2); feh shows it, as it does .jpg and .arw (TIFF)
+[ -n "$(xdg-mime query default image/x-canon-cr2)" ] || xdg-mime default feh.desktop image/x-canon-cr2
+
 # 4. Wine prefix with fonts registered (WPF crashes in text layout without them) and photos
 #    opened by the system's viewer, as Windows does, once
-marker="$WINEPREFIX/.wine-sh-setup-2"
+marker="$WINEPREFIX/.wine-sh-setup-3"
 if [ ! -f "$marker" ]; then
   log "preparing Wine prefix $WINEPREFIX"
   # no Mono/Gecko install prompts; only here: with mscoree off, .NET IL-only dlls fail to load later
@@ -72,7 +75,7 @@ if [ ! -f "$marker" ]; then
     printf '[HKEY_LOCAL_MACHINE\\Software\\Microsoft\\Windows NT\\CurrentVersion\\Fonts]\r\n'
     for f in "$fontdir"/*.ttf; do f=$(basename "$f"); printf '"%s (TrueType)"="%s"\r\n' "${f%.ttf}" "$f"; done
     printf '\r\n[HKEY_CLASSES_ROOT\\imagen.foto\\shell\\open\\command]\r\n@="\\"C:\\\\windows\\\\system32\\\\winebrowser.exe\\" \\"%%1\\""\r\n'
-    for e in jpg jpeg png bmp gif tif tiff; do printf '\r\n[HKEY_CLASSES_ROOT\\.%s]\r\n@="imagen.foto"\r\n' "$e"; done
+    for e in jpg jpeg png bmp gif tif tiff cr2 raw arw; do printf '\r\n[HKEY_CLASSES_ROOT\\.%s]\r\n@="imagen.foto"\r\n' "$e"; done
   } | iconv -f UTF-8 -t UTF-16 >"$WINEPREFIX/drive_c/fonts.reg"
   "$WINE" regedit /S 'C:\fonts.reg' >/dev/null 2>&1
   "$WINESERVER" -w
