@@ -33,13 +33,14 @@ Public Class MetadatosExif
     End Sub
 
     ''' <summary>
-    ''' All path-based constructors end here. A missing or undecodable file makes BitmapFrame.Create
-    ''' throw here, not on the first property read.
+    ''' All path-based constructors end here. A missing or undecodable file throws here, not on the
+    ''' first property read. The frame is read from a copy of the file's bytes, so the file is not
+    ''' held open and can be renamed at once.
     ''' </summary>
     Sub New(ByVal imageUri As Uri)
         Dim frame As BitmapFrame
         ' creamos el objeto BitmapSource con los metadatos de la imagen
-        frame = BitmapFrame.Create(imageUri, BitmapCreateOptions.DelayCreation, BitmapCacheOption.None)
+        frame = BitmapFrame.Create(New MemoryStream(File.ReadAllBytes(If(imageUri.IsAbsoluteUri, imageUri.LocalPath, imageUri.OriginalString))), BitmapCreateOptions.DelayCreation, BitmapCacheOption.None)
         ' Obtenemos los metadatos del BitmapFrame
         _metadatos = CType(frame.Metadata, BitmapMetadata)
 

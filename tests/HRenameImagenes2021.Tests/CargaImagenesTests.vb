@@ -7,17 +7,17 @@ Imports Dll_Wpf_UC_Libreria_2020.Util.Numeros
 Public Class CargaImagenesTests
 
     <Fact>
-    Public Sub BuscarCarpeta_MuestraUnaMiniaturaPorImagenConSuFecha()
-        Dim carpeta = CarpetaConFotos("a.jpg", "b.jpg", "c.jpg", "nota.txt")
+    Public Sub BuscarCarpeta_MuestraUnaMiniaturaPorImagenConSuFechaYNoRetieneLosFicheros()
+        Dim carpeta = CarpetaConFotos("a.jpg", "b.jpg", "c.jpg", "x.CR2", "nota.txt")
         Dim vista As Uc_02MainAplicacion = Nothing
         Sta.Run(Sub()
                     vista = New Uc_02MainAplicacion()
                     vista.ControlBusquedaFicheros.ZDirectorio = carpeta.FullName
                     vista.ControlBusquedaFicheros.Buscar()
                 End Sub)
-        Esperar(Function() vista.coleccionObservable.Count = 3 AndAlso vista.textBoxNumeroImagenesTotales.Text = "3")
+        Esperar(Function() vista.coleccionObservable.Count = 4 AndAlso vista.textBoxNumeroImagenesTotales.Text = "4")
         Sta.Run(Sub()
-                    Assert.Equal({"a.jpg", "b.jpg", "c.jpg"}, vista.coleccionObservable.Select(Function(i) i.Name).OrderBy(Function(n) n))
+                    Assert.Equal({"a.jpg", "b.jpg", "c.jpg", "x.CR2"}, vista.coleccionObservable.Select(Function(i) i.Name).OrderBy(Function(n) n))
                     For Each item In vista.coleccionObservable
                         Assert.True(item.ImagenMiniatura.PixelWidth > 0)
                         Dim creado = New FileInfo(item.NombreFicheroORIGINAL.FullName).CreationTimeUtc
@@ -30,6 +30,10 @@ Public Class CargaImagenesTests
                     Dim imagen = Descendientes(Of Image)(vista.MyListBoxFotos.ItemContainerGenerator.ContainerFromIndex(0)).First()
                     Assert.Same(vista.coleccionObservable(0).ImagenMiniatura, imagen.Source)
                     ventana.Close()
+                    ' Reading the thumbnails and EXIF left no loaded file open: each can be renamed at once.
+                    For Each item In vista.coleccionObservable
+                        File.Move(item.NombreFicheroORIGINAL.FullName, item.NombreFicheroORIGINAL.FullName & ".nuevo")
+                    Next
                 End Sub)
     End Sub
 

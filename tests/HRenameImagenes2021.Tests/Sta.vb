@@ -51,12 +51,12 @@ Friend Module Ficheros
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "HRename_" & Guid.NewGuid().ToString("N")))
     End Function
 
-    ''' <summary>A new folder holding the named files: small JPEGs made with WPF's encoder, and text in any other file.</summary>
+    ''' <summary>A new folder holding the named files: text in a .txt file, and a small JPEG made with WPF's encoder under any other name.</summary>
     Friend Function CarpetaConFotos(ParamArray nombres() As String) As DirectoryInfo
         Dim carpeta = CarpetaNueva()
         For Each nombre In nombres
             Dim ruta = Path.Combine(carpeta.FullName, nombre)
-            If nombre.EndsWith(".jpg") Then
+            If Not nombre.EndsWith(".txt") Then
                 Dim codificador As New JpegBitmapEncoder()
                 codificador.Frames.Add(BitmapFrame.Create(BitmapSource.Create(64, 48, 96, 96, PixelFormats.Gray8, Nothing, New Byte(64 * 48 - 1) {}, 64)))
                 Using fichero = File.Create(ruta)
