@@ -39,6 +39,8 @@ Public Class CargaImagenesTests
 
     <Fact>
     Public Sub Cargador_CancelacionErrorYListaVacia()
+        ' The program's Application is running, as it always is when the loader runs: its error path writes to the program's log.
+        Sta.Procesar()
         Dim ficheros = New ObservableCollection(Of FileInfo)(CarpetaConFotos("a.jpg").GetFiles())
 
         Dim cancelado As New CancellationTokenSource()

@@ -3,6 +3,18 @@ Imports System.Windows.Threading
 
 ' Every WPF test runs on the one STA thread, and several share the program's INI file.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+<Assembly: AssemblyFixture(GetType(CierreDelPrograma))>
+
+''' <summary>After the last test the program's Application shuts down, as when the program is closed:
+''' a process that ends with its WPF thread still running crashes under Wine.</summary>
+Public NotInheritable Class CierreDelPrograma
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Sta.Terminar()
+    End Sub
+
+End Class
 
 ''' <summary>
 ''' Runs test code on one STA thread with a running dispatcher and the program's own Application,
@@ -10,6 +22,7 @@ Imports System.Windows.Threading
 ''' </summary>
 Friend Module Sta
 
+    Private hilo As Thread
     Private ReadOnly despachador As Dispatcher = Arrancar()
 
     Private Function Arrancar() As Dispatcher
@@ -17,14 +30,14 @@ Friend Module Sta
         File.Delete(New Dll_Wpf_UC_Libreria_2020.Util.Ini.IniFile("H_RenameImagenes2021").RutaFichero)
         Dim listo As New ManualResetEventSlim()
         Dim resultado As Dispatcher = Nothing
-        Dim hilo As New Thread(Sub()
-                                   resultado = Dispatcher.CurrentDispatcher
-                                   Dim programa As New H_RenameImagenes2021.Application()
-                                   programa.InitializeComponent()
-                                   programa.ShutdownMode = ShutdownMode.OnExplicitShutdown
-                                   listo.Set()
-                                   Dispatcher.Run()
-                               End Sub) With {.IsBackground = True}
+        hilo = New Thread(Sub()
+                              resultado = Dispatcher.CurrentDispatcher
+                              Dim programa As New H_RenameImagenes2021.Application()
+                              programa.InitializeComponent()
+                              programa.ShutdownMode = ShutdownMode.OnExplicitShutdown
+                              listo.Set()
+                              Dispatcher.Run()
+                          End Sub) With {.IsBackground = True}
         hilo.SetApartmentState(ApartmentState.STA)
         hilo.Start()
         listo.Wait()
@@ -34,6 +47,14 @@ Friend Module Sta
     ''' <summary>Runs the action on the STA thread; its exceptions reach the caller.</summary>
     Friend Sub Run(accion As Action)
         despachador.Invoke(accion)
+    End Sub
+
+    ''' <summary>Shuts the program's Application down (its windows close), then its dispatcher, which this thread started, and waits for the thread to end.</summary>
+    Friend Sub Terminar()
+        Run(Sub() System.Windows.Application.Current.Shutdown())
+        Procesar()
+        despachador.InvokeShutdown()
+        hilo.Join()
     End Sub
 
     ''' <summary>Lets the dispatcher process what is queued (layout, bindings, events).</summary>
