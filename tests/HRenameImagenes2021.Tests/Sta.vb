@@ -22,7 +22,6 @@ End Class
 ''' </summary>
 Friend Module Sta
 
-    Private hilo As Thread
     Private ReadOnly despachador As Dispatcher = Arrancar()
 
     Private Function Arrancar() As Dispatcher
@@ -30,14 +29,14 @@ Friend Module Sta
         File.Delete(New Dll_Wpf_UC_Libreria_2020.Util.Ini.IniFile("H_RenameImagenes2021").RutaFichero)
         Dim listo As New ManualResetEventSlim()
         Dim resultado As Dispatcher = Nothing
-        hilo = New Thread(Sub()
-                              resultado = Dispatcher.CurrentDispatcher
-                              Dim programa As New H_RenameImagenes2021.Application()
-                              programa.InitializeComponent()
-                              programa.ShutdownMode = ShutdownMode.OnExplicitShutdown
-                              listo.Set()
-                              Dispatcher.Run()
-                          End Sub) With {.IsBackground = True}
+        Dim hilo As New Thread(Sub()
+                                   resultado = Dispatcher.CurrentDispatcher
+                                   Dim programa As New H_RenameImagenes2021.Application()
+                                   programa.InitializeComponent()
+                                   programa.ShutdownMode = ShutdownMode.OnExplicitShutdown
+                                   listo.Set()
+                                   Dispatcher.Run()
+                               End Sub) With {.IsBackground = True}
         hilo.SetApartmentState(ApartmentState.STA)
         hilo.Start()
         listo.Wait()
@@ -54,7 +53,7 @@ Friend Module Sta
         Run(Sub() System.Windows.Application.Current.Shutdown())
         Procesar()
         despachador.InvokeShutdown()
-        hilo.Join()
+        despachador.Thread.Join()
     End Sub
 
     ''' <summary>Lets the dispatcher process what is queued (layout, bindings, events).</summary>
