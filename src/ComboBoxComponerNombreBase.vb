@@ -123,7 +123,7 @@ Public MustInherit Class ComboBoxComponerNombreBase
                     End If
                 Next intId
                 If found Then
-                    Me.SelectedValue = value
+                    Me.SelectedIndex = intId
                 Else
                     Text = value
                 End If

@@ -163,6 +163,8 @@ Public Class ItemUnaImagenCargaDatosDirector
         '------------------------------------------------\
         '   Las paso a lista
         '-----------------------------------------------
+        ' A new list on every run, so a second run does not add the images again.
+        ListaImagenesFinalOfItemUnaImagen = New List(Of ItemUnaImagen)
         For Each unFichero As FileInfo In colImagenesCqs.ListaFicherosImagenesFinalFI
             Dim unaImagenUNO As New ItemUnaImagen(unFichero)
             ListaImagenesFinalOfItemUnaImagen.Add(unaImagenUNO)

@@ -243,7 +243,7 @@ Public Class MetadatosExif
 
     Public ReadOnly Property Copyright() As ExifTag
         Get
-            Dim o As Object = QueryMetadata("/app1/ifd/exif/subifd:{uint=33432}")
+            Dim o As Object = QueryMetadata("/app1/ifd/exif:{uint=33432}")
             If o IsNot Nothing Then
                 Return New ExifTag(33432, "Exif.Image.Copyright", "Copyright information", CStr(o))
             End If
@@ -252,8 +252,8 @@ Public Class MetadatosExif
     End Property
 
     ''' <summary>
-    ''' Always reports the time as 1/x seconds whenever the numerator exceeds 1. A numerator of 0 or
-    ''' 1 leaves the stored fraction as it is.
+    ''' Reports the time as 1/x seconds whenever the numerator exceeds 1 and is below the
+    ''' denominator. Otherwise, a long exposure among them, the stored fraction is left as it is.
     ''' </summary>
     Public ReadOnly Property ExposureTime() As ExifTag
         Get
@@ -267,7 +267,7 @@ Public Class MetadatosExif
                     'Cuando el numerador es mayor a 1, entonces lo divido
                     '  por el numerador, para que la divisio siempre
                     '  sea (1/algunNumero) Seg
-                    If xer.Numerador > 1 Then
+                    If xer.Numerador > 1 AndAlso xer.Numerador < xer.Denominador Then
                         xer.Denominador = CUInt(xer.Denominador / xer.Numerador)
                         xer.Denominador = Math.Floor(xer.Denominador)
                         xer.Numerador = 1
@@ -638,7 +638,7 @@ Public Class MetadatosExif
                         Case 13
                             flash_ = "On, no retorno detectada"
                         Case 15
-                            flash_ = "Disparado, retorno detectado"
+                            flash_ = "On, retorno detectado"
                         Case 16
                             flash_ = "Off, no disparado"
                         Case 20
@@ -790,8 +790,7 @@ Public Class MetadatosExif
     End Property
 
     ''' <summary>
-    ''' Here code 0 reads "Ninguno" and the units start at 1. This differs from ResolutionUnit,
-    ''' where 1 is "Ninguno".
+    ''' Same codes as ResolutionUnit: 1 is "Ninguno", 2 inches and 3 centimetres.
     ''' </summary>
     Public ReadOnly Property FocalPlaneResolutionUnit() As ExifTag
         Get
@@ -803,15 +802,15 @@ Public Class MetadatosExif
                 Dim u As UShort? = CType(o, UShort?)
                 If Not u Is Nothing Then
                     Select Case u.Value
-                        Case 0
-                            resUnit = "Ninguno"
                         Case 1
-                            resUnit = "Pulgadas (inches)"
+                            resUnit = "Ninguno"
                         Case 2
-                            resUnit = "Centímetros (cm)"
+                            resUnit = "Pulgadas (inches)"
                         Case 3
-                            resUnit = "Milímetros (mm)"
+                            resUnit = "Centímetros (cm)"
                         Case 4
+                            resUnit = "Milímetros (mm)"
+                        Case 5
                             resUnit = "Micrómetros (um)"
                         Case Else
                             resUnit = "Desconocido"
@@ -1215,7 +1214,7 @@ Public Class MetadatosExif
                 Else
                     uIntFile = Convert.ToUInt32(o)
                 End If
-                Return New ExifTag(40962, "Exif.Image.ImageNumber", "Número asignado a la imagen", Convert.ToString(uIntFile))
+                Return New ExifTag(37393, "Exif.Image.ImageNumber", "Número asignado a la imagen", Convert.ToString(uIntFile))
             End If
             Return ExifTag.Empty
         End Get
@@ -1225,7 +1224,7 @@ Public Class MetadatosExif
         Get
             Dim o As Object = QueryMetadata("/app1/ifd/exif:{uint=315}")
             If o IsNot Nothing Then
-                Return New ExifTag(269, "Exif.Image.Artista", "Fotógrafo", CStr(o))
+                Return New ExifTag(315, "Exif.Image.Artista", "Fotógrafo", CStr(o))
             End If
             Return ExifTag.Empty
         End Get
@@ -1234,7 +1233,7 @@ Public Class MetadatosExif
     Public ReadOnly Property Comment() As ExifTag
         Get
             'Ver:  Problemas con Aplicación: Xiaomi Mi 10 Lite 5G Image Metadata Viewer
-            Dim o As Object = QueryMetadata("/app1/ifd/exif:{uint=37510}")
+            Dim o As Object = QueryMetadata("/app1/ifd/exif/subifd:{uint=37510}")
             ' The stored object is converted with CStr and not decoded further.
             If o IsNot Nothing Then
                 'Ver:  UserComment

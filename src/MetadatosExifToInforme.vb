@@ -241,7 +241,7 @@ Public Class MetadatosExifToInforme
             ' columna 3
             sw.WriteLine(formato, " X Aperture Value      ", Me.MetadatosExif.ApertureValue)
             ' columna 6
-            sw.WriteLine(formato, " - Tiempo de exposición         ", Me.MetadatosExif.ExposureProgram)
+            sw.WriteLine(formato, " - Tiempo de exposición         ", Me.MetadatosExif.ExposureTime)
             ' columna 7
             sw.WriteLine(formato, " X ExposureTime        ", Me.MetadatosExif.ExposureTime)
             ' columna 8

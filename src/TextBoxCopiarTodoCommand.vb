@@ -43,9 +43,10 @@ Public NotInheritable Class TextBoxCopiarTodoCommand
                     ' Copy works on the current selection, which is why SelectAll must run before
                     ' it.
                     tb.Copy()
+                    ' The caret goes first: setting it afterwards would collapse the selection.
+                    tb.CaretIndex = currentCaretIndex
                     tb.SelectionStart = currentSelectionStart
                     tb.SelectionLength = currentSelectionLength
-                    tb.CaretIndex = currentCaretIndex
                 End If
             End If
         End If

@@ -344,9 +344,8 @@ Public Class AjustesDeFormatoMemento
             Return campoNumeroIntervalo
         End Get
         Set(value As String)
-            ' A blank or whitespace interval becomes "2", even though Reset and the INI default
-            ' both use "1".
-            If (String.IsNullOrWhiteSpace(value)) Then value = "2"
+            ' A blank or whitespace interval becomes "1", the value Reset and the INI default use.
+            If (String.IsNullOrWhiteSpace(value)) Then value = "1"
             campoNumeroIntervalo = value
         End Set
     End Property

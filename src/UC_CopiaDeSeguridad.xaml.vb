@@ -62,7 +62,7 @@ Public Class UC_CopiaDeSeguridad
     ''' </summary>
     Private Shared Sub OnZDirectorioDondeSeHaceLaCopiaPropertyChanged(target As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim controlCheckBox = TryCast(target, UC_CopiaDeSeguridad)
-        controlCheckBox.TextBoxNombreDirectorioDondeSeHaceLaCopia.ZText = e.NewValue.ToString()
+        controlCheckBox.TextBoxNombreDirectorioDondeSeHaceLaCopia.ZText = Convert.ToString(e.NewValue)
     End Sub
     ''' <summary>
     ''' This fires for user edits and also for values pushed in by a restore, so ZValueChanged is

@@ -214,11 +214,11 @@ Public Class Uc_00MainAplicacion
     End Sub
 
     ''' <summary>
-    ''' Acts on the ListBox's SelectedItem, not necessarily the item whose check box changed.
+    ''' Acts on the item whose check box changed, not on the ListBox's SelectedItem.
     ''' Checked also fires when the bound IsSelected turns True from code.
     ''' </summary>
     Private Sub CheckBoxImagenSeleccionada_Checked(sender As Object, e As RoutedEventArgs) 'Checked="CheckBoxImagenSeleccionada_Checked"
-        Dim ItemSelelected As LayerModelo.ItemUnaImagen = CType(Me.MyListBoxFotos.SelectedItem, H_RenameImagenes2021.LayerModelo.ItemUnaImagen)
+        Dim ItemSelelected As LayerModelo.ItemUnaImagen = CType(CType(sender, FrameworkElement).DataContext, H_RenameImagenes2021.LayerModelo.ItemUnaImagen)
         If ItemSelelected Is Nothing Then Exit Sub
         ItemSelelected.IsSelected = True
         Me.SetInfoSeleccionados()
@@ -227,7 +227,7 @@ Public Class Uc_00MainAplicacion
 
 
     Private Sub CheckBoxImagenSeleccionada_Unchecked(sender As Object, e As RoutedEventArgs) 'Unchecked="CheckBoxImagenSeleccionada_Unchecked"
-        Dim ItemSelelected As LayerModelo.ItemUnaImagen = CType(Me.MyListBoxFotos.SelectedItem, H_RenameImagenes2021.LayerModelo.ItemUnaImagen)
+        Dim ItemSelelected As LayerModelo.ItemUnaImagen = CType(CType(sender, FrameworkElement).DataContext, H_RenameImagenes2021.LayerModelo.ItemUnaImagen)
         If ItemSelelected Is Nothing Then Exit Sub
         ItemSelelected.IsSelected = False
         Me.SetInfoSeleccionados()
@@ -418,8 +418,9 @@ Public Class Uc_00MainAplicacion
     Private Async Sub AccionProcesoCargaImagenesMiniaturaTask()
         Try
             Dim TaskResult As List(Of H_RenameImagenes2021.LayerModelo.ItemUnaImagen)
-            ' Each load gets a new token source, so a cancellation from an earlier run does not
-            ' carry over to this one.
+            ' A load still running from an earlier search is cancelled first. Each load gets a new
+            ' token source, so a cancellation from an earlier run does not carry over to this one.
+            If Me.ObjCargador.IsBusy Then Me.SourceCancellationToken.Cancel()
             Me.SourceCancellationToken = New CancellationTokenSource
             Me.TokenCancellation = Me.SourceCancellationToken.Token
 
@@ -427,19 +428,21 @@ Public Class Uc_00MainAplicacion
 
             Me.ObjCargador = New LayerModelo.ItemUnaImagenCargaDatosDirectorTask(ControlBusquedaFicheros.ZColeccionObservableFicherosEncontradosFI, Progress, Me.TokenCancellation)
             Me.ObjCargador.SeEscribeElLog = True
+            ' This run keeps its own loader and token source: a later search replaces the fields.
+            Dim cargador As LayerModelo.ItemUnaImagenCargaDatosDirectorTask = Me.ObjCargador, fuente As CancellationTokenSource = Me.SourceCancellationToken
             ' ExecuteTrabajo runs on a thread pool thread. The code after the Await resumes on the
             ' UI thread, and the Clear and Add calls on the bound collection need that.
             TaskResult = Await Task.Run(Function() As List(Of LayerModelo.ItemUnaImagen)
-                                            Me.ObjCargador.ExecuteTrabajo()
-                                            Return Me.ObjCargador.ListaItemUnaImagenFinal
+                                            cargador.ExecuteTrabajo()
+                                            Return cargador.ListaItemUnaImagenFinal
                                         End Function)
             ' The outcome comes from ObjCargador.TaskStatus, which the loader sets itself, not
             ' from the status of the awaited Task.Run task.
-            Select Case Me.ObjCargador.TaskStatus
+            Select Case cargador.TaskStatus
                 Case TaskStatus.RanToCompletion
                     Me.ControlBusquedaFicheros.ZAccesoTextBoxInformacionText = "[Carga imágenes miniatura] ¡¡ Hecho!!"
                     Me.coleccionObservable.Clear()
-                    For Each x As LayerModelo.ItemUnaImagen In Me.ObjCargador.ListaItemUnaImagenFinal
+                    For Each x As LayerModelo.ItemUnaImagen In cargador.ListaItemUnaImagenFinal
                         Me.coleccionObservable.Add(x)
                     Next
 
@@ -447,14 +450,14 @@ Public Class Uc_00MainAplicacion
                     ' A fault with an empty result list is reported as an empty folder, not as an
                     ' error. Only a fault with loaded items opens the problem description in
                     ' Notepad and writes it to the error log.
-                    If Me.ObjCargador.ListaItemUnaImagenFinal.Count = 0 Then
+                    If cargador.ListaItemUnaImagenFinal.Count = 0 Then
                         Me.ControlBusquedaFicheros.ZAccesoTextBoxInformacionText = "[Carga imágenes miniatura] -Proceso terminado"
                         ControlBusquedaFicheros.ZAccesoTextBoxInformacionText &= Environment.NewLine
                         ControlBusquedaFicheros.ZAccesoTextBoxInformacionText &= "No se ha encontrado ningún fichero en el directorio"
                     Else
                         Me.ControlBusquedaFicheros.ZAccesoTextBoxInformacionText = "error no controlado"
-                        Dll_Wpf_UC_Libreria_2020.Util.Lanzar.WpfLanzarNotepad.MostarTextoToNotePad(Me.ObjCargador.MyResultadoValidacionPersonalizada.DescripcionProblema)
-                        My.Application.WriteEntryError(Me.ObjCargador.MyResultadoValidacionPersonalizada.DescripcionProblema)
+                        Dll_Wpf_UC_Libreria_2020.Util.Lanzar.WpfLanzarNotepad.MostarTextoToNotePad(cargador.MyResultadoValidacionPersonalizada.DescripcionProblema)
+                        My.Application.WriteEntryError(cargador.MyResultadoValidacionPersonalizada.DescripcionProblema)
                     End If
 
                 Case TaskStatus.Canceled
@@ -470,15 +473,15 @@ Public Class Uc_00MainAplicacion
                         MyStringWriter.WriteLine("ERROR {0} > {1} > {2}", System.Reflection.MethodBase.GetCurrentMethod.Module.Name, System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name, System.Reflection.MethodBase.GetCurrentMethod.Name)
                         MyStringWriter.WriteLine("Problema detectado: ")
                         MyStringWriter.WriteLine("El proceso Task no actualiza correctamente la variable TaskStatus")
-                        MyStringWriter.WriteLine("Valor recibido: [{0}]", Me.ObjCargador.TaskStatus)
+                        MyStringWriter.WriteLine("Valor recibido: [{0}]", cargador.TaskStatus)
                         MyStringWriter.WriteLine("-------------")
-                        MyStringWriter.WriteLine(Me.ObjCargador.ToInforme)
+                        MyStringWriter.WriteLine(cargador.ToInforme)
                         MyStringWriter.WriteLine("/ Eof")
                         MyStringWriter.Flush()
                         Throw New Exception(MyStringWriter.ToString)
                     End Using
             End Select
-            Me.SourceCancellationToken.Dispose()
+            fuente.Dispose()
 
         Catch ex As Exception
             Dll_Wpf_UC_Libreria_2020.Util.Lanzar.WpfLanzarNotepad.MostarTextoToNotePad(ex.Message)

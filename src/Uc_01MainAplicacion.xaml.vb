@@ -244,8 +244,9 @@ Class Uc_01MainAplicacion
 
         Try
 
-            ' Each load gets a new token source, so earlier cancellation state does not carry
-            ' over.
+            ' A load still running from an earlier search is cancelled first. Each load gets a new
+            ' token source, so earlier cancellation state does not carry over.
+            If ObjCargador.IsBusy Then SourceCancellationToken.Cancel()
             SourceCancellationToken = New CancellationTokenSource
             TokenCancellation = SourceCancellationToken.Token
 
@@ -253,17 +254,19 @@ Class Uc_01MainAplicacion
 
             ObjCargador = New ItemUnaImagenCargaDatosDirectorTask(ControlBusquedaFicheros.ZColeccionObservableFicherosEncontradosFI, Progress, TokenCancellation)
             ObjCargador.SeEscribeElLog = True
+            ' This run keeps its own loader and token source: a later search replaces the fields.
+            Dim cargador As ItemUnaImagenCargaDatosDirectorTask = ObjCargador, fuente As CancellationTokenSource = SourceCancellationToken
 
             ' The loader runs on a thread-pool thread to keep the UI responsive. Code after the
             ' Await continues on the UI thread, so it can touch controls and the collection.
             Dim ListaImagenes As List(Of ItemUnaImagen) = Await Task.Run(Function()
-                                                                              ObjCargador.ExecuteTrabajo()
-                                                                              Return ObjCargador.ListaItemUnaImagenFinal
+                                                                              cargador.ExecuteTrabajo()
+                                                                              Return cargador.ListaItemUnaImagenFinal
                                                                           End Function)
 
             ' The outcome is read from the loader's own TaskStatus property, not from the awaited
             ' task.
-            Dim EstadoTask As TaskStatus = ObjCargador.TaskStatus
+            Dim EstadoTask As TaskStatus = cargador.TaskStatus
 
             Select Case EstadoTask
 
@@ -274,7 +277,7 @@ Class Uc_01MainAplicacion
                     ' Cleared first so that repeated loads do not duplicate items.
                     coleccionObservable.Clear()
 
-                    For Each MyItem As ItemUnaImagen In ObjCargador.ListaItemUnaImagenFinal
+                    For Each MyItem As ItemUnaImagen In cargador.ListaItemUnaImagenFinal
                         coleccionObservable.Add(MyItem)
                     Next
 
@@ -282,14 +285,14 @@ Class Uc_01MainAplicacion
 
                     ' A Faulted status with an empty result is reported as "no file found" rather
                     ' than as an error.
-                    If ObjCargador.ListaItemUnaImagenFinal.Count = 0 Then
+                    If cargador.ListaItemUnaImagenFinal.Count = 0 Then
                         ControlBusquedaFicheros.ZAccesoTextBoxInformacionText = "[Carga imágenes miniatura] -Proceso terminado"
                         ControlBusquedaFicheros.ZAccesoTextBoxInformacionText &= Environment.NewLine
                         ControlBusquedaFicheros.ZAccesoTextBoxInformacionText &= "No se ha encontrado ningún fichero en el directorio"
                     Else
                         ControlBusquedaFicheros.ZAccesoTextBoxInformacionText = "error no controlado"
-                        WpfLanzarNotepad.MostarTextoToNotePad(ObjCargador.MyResultadoValidacionPersonalizada.DescripcionProblema)
-                        My.Application.WriteEntryError(ObjCargador.MyResultadoValidacionPersonalizada.DescripcionProblema)
+                        WpfLanzarNotepad.MostarTextoToNotePad(cargador.MyResultadoValidacionPersonalizada.DescripcionProblema)
+                        My.Application.WriteEntryError(cargador.MyResultadoValidacionPersonalizada.DescripcionProblema)
                     End If
 
                 Case TaskStatus.Canceled
@@ -307,9 +310,9 @@ Class Uc_01MainAplicacion
                         sw.WriteLine("ERROR {0} > {1} > {2}", Reflection.MethodBase.GetCurrentMethod.Module.Name, Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name, Reflection.MethodBase.GetCurrentMethod.Name)
                         sw.WriteLine("Problema detectado: ")
                         sw.WriteLine("El proceso Task no actualiza correctamente la variable TaskStatus")
-                        sw.WriteLine("Valor recibido: [{0}]", ObjCargador.TaskStatus)
+                        sw.WriteLine("Valor recibido: [{0}]", cargador.TaskStatus)
                         sw.WriteLine("-------------")
-                        sw.WriteLine(ObjCargador.ToInforme())
+                        sw.WriteLine(cargador.ToInforme())
                         sw.WriteLine("/ Eof")
                         sw.Flush()
                         MensajeError = sw.ToString
@@ -321,7 +324,7 @@ Class Uc_01MainAplicacion
 
             End Select
 
-            SourceCancellationToken.Dispose()
+            fuente.Dispose()
 
         Catch ex As Exception
 
@@ -367,8 +370,8 @@ Class Uc_01MainAplicacion
 
     Private Sub CheckBoxImagenSeleccionada_Checked(sender As Object, e As RoutedEventArgs)
 
-        ' Acts on the ListBox's SelectedItem, not on the item whose check box raised the event.
-        Dim ObjItemUnaImagen As ItemUnaImagen = CType(MyListBoxFotos.SelectedItem, ItemUnaImagen)
+        ' Acts on the item whose check box raised the event, not on the ListBox's SelectedItem.
+        Dim ObjItemUnaImagen As ItemUnaImagen = CType(CType(sender, FrameworkElement).DataContext, ItemUnaImagen)
 
         If ObjItemUnaImagen Is Nothing Then Exit Sub
 
@@ -382,7 +385,7 @@ Class Uc_01MainAplicacion
 
     Private Sub CheckBoxImagenSeleccionada_Unchecked(sender As Object, e As RoutedEventArgs)
 
-        Dim ObjItemUnaImagen As ItemUnaImagen = CType(MyListBoxFotos.SelectedItem, ItemUnaImagen)
+        Dim ObjItemUnaImagen As ItemUnaImagen = CType(CType(sender, FrameworkElement).DataContext, ItemUnaImagen)
 
         If ObjItemUnaImagen Is Nothing Then Exit Sub
 
@@ -563,9 +566,9 @@ Class Uc_01MainAplicacion
 
             Dim MyItem As ItemUnaImagen = CType(MyListBoxFotos.Items.GetItemAt(i), ItemUnaImagen)
 
-            ' The comparison is case-sensitive, so a file ending in .JPG does not match.
-            If MyItem.NombreFicheroORIGINAL.Extension = ".jpg" OrElse
-               MyItem.NombreFicheroORIGINAL.Extension = ".jpeg" Then
+            ' The comparison ignores case, so a file ending in .JPG matches too.
+            If MyItem.NombreFicheroORIGINAL.Extension.ToLowerInvariant() = ".jpg" OrElse
+               MyItem.NombreFicheroORIGINAL.Extension.ToLowerInvariant() = ".jpeg" Then
 
                 NewSelectedItems.Add(MyItem)
 
@@ -596,11 +599,11 @@ Class Uc_01MainAplicacion
 
             Dim MyItem As ItemUnaImagen = CType(MyListBoxFotos.Items.GetItemAt(i), ItemUnaImagen)
 
-            ' True for .cr2, .raw and .arw. For example, ".cr2" makes the inner AndAlso False, and
-            ' Not turns that into True.
-            If Not (MyItem.NombreFicheroORIGINAL.Extension <> ".cr2" AndAlso
-               MyItem.NombreFicheroORIGINAL.Extension <> ".raw") OrElse
-               MyItem.NombreFicheroORIGINAL.Extension = ".arw" Then
+            ' True for .cr2, .raw and .arw in any case. For example, ".CR2" makes the inner AndAlso
+            ' False, and Not turns that into True.
+            If Not (MyItem.NombreFicheroORIGINAL.Extension.ToLowerInvariant() <> ".cr2" AndAlso
+               MyItem.NombreFicheroORIGINAL.Extension.ToLowerInvariant() <> ".raw") OrElse
+               MyItem.NombreFicheroORIGINAL.Extension.ToLowerInvariant() = ".arw" Then
 
                 NewSelectedItems.Add(MyItem)
 

@@ -53,6 +53,8 @@ Class Uc_02MainAplicacion
 
 
         'Task------------------------------------>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>
+        ' A load still running from an earlier search is cancelled first.
+        CancelarCarga()
         SourceCancellationToken = New CancellationTokenSource
         ' The token must come from the new source; otherwise the loader would get the token of the
         ' previous, possibly disposed, source.
@@ -62,6 +64,8 @@ Class Uc_02MainAplicacion
         ControlBusquedaFicheros.ZAccesoTextBoxInformacionText = "[Carga imágenes miniatura] Iniciando el proceso....  Espera"
 
         ObjCargador = New ItemUnaImagenCargaDatosDirectorTask(ControlBusquedaFicheros.ZColeccionObservableFicherosEncontradosFI, Progress, TokenCancellation) With {.SeEscribeElLog = True}
+        ' This run keeps its own loader and token source: a later search replaces the fields.
+        Dim cargador As ItemUnaImagenCargaDatosDirectorTask = ObjCargador, fuente As CancellationTokenSource = SourceCancellationToken
 
 
         'Este simplemente captura y traslada el texto, El problema esta en el control que lo recibe
@@ -69,13 +73,13 @@ Class Uc_02MainAplicacion
 
             Dim ListaFinal As List(Of H_RenameImagenes2021.LayerModelo.ItemUnaImagen) = Await Task.Run(Function()
 
-                                                                                                           ObjCargador.ExecuteTrabajo()
-                                                                                                           Return ObjCargador.ListaItemUnaImagenFinal
+                                                                                                           cargador.ExecuteTrabajo()
+                                                                                                           Return cargador.ListaItemUnaImagenFinal
                                                                                                        End Function)
 
             ' The branch follows the status the loader records, not the awaited Task, which
             ' finishes normally unless ExecuteTrabajo itself throws.
-            Select Case ObjCargador.TaskStatus
+            Select Case cargador.TaskStatus
 
                 Case TaskStatus.RanToCompletion
 
@@ -83,7 +87,7 @@ Class Uc_02MainAplicacion
                     ' Clear and Add keep the same collection instance that the list is already
                     ' bound to, instead of replacing it.
                     coleccionObservable.Clear()
-                    For Each objListaFinal In ObjCargador.ListaItemUnaImagenFinal
+                    For Each objListaFinal In cargador.ListaItemUnaImagenFinal
                         coleccionObservable.Add(objListaFinal)
                     Next
 
@@ -92,7 +96,7 @@ Class Uc_02MainAplicacion
 
                     ' A Faulted status with an empty list is shown as "no files found"; with items
                     ' it is an unhandled error.
-                    If ObjCargador.ListaItemUnaImagenFinal.Count = 0 Then
+                    If cargador.ListaItemUnaImagenFinal.Count = 0 Then
 
 
                         ControlBusquedaFicheros.ZAccesoTextBoxInformacionText = "[Carga imágenes miniatura] -Proceso terminado"
@@ -105,11 +109,11 @@ Class Uc_02MainAplicacion
 
 
                         '*************************************************************************************************************
-                        WpfLanzarNotepad.MostarTextoToNotePad(ObjCargador.MyResultadoValidacionPersonalizada.DescripcionProblema)
+                        WpfLanzarNotepad.MostarTextoToNotePad(cargador.MyResultadoValidacionPersonalizada.DescripcionProblema)
                         '///////////////////////////////////////////////////////////////////////////////////////////////////////////
                         'Diseño por contrato mensaje para "code contract"
                         'Programacion defensiva, enviar mensaje,  para la depuracion en tiempo de desarrollo
-                        My.Application.WriteEntryError(ObjCargador.MyResultadoValidacionPersonalizada.DescripcionProblema)
+                        My.Application.WriteEntryError(cargador.MyResultadoValidacionPersonalizada.DescripcionProblema)
 
                     End If
 
@@ -133,10 +137,10 @@ Class Uc_02MainAplicacion
                                                  System.Reflection.MethodBase.GetCurrentMethod().Name)
                         MyStringWriter.WriteLine("Problema detectado: ")
                         MyStringWriter.WriteLine("El proceso Task no actualiza correctamente la variable TaskStatus")
-                        MyStringWriter.WriteLine("Valor recibido: [{0}]", ObjCargador.TaskStatus)
+                        MyStringWriter.WriteLine("Valor recibido: [{0}]", cargador.TaskStatus)
 
                         MyStringWriter.WriteLine("-------------")
-                        MyStringWriter.WriteLine(ObjCargador.ToInforme)
+                        MyStringWriter.WriteLine(cargador.ToInforme)
 
                         MyStringWriter.WriteLine("/ Eof")
                         MyStringWriter.Flush()
@@ -145,9 +149,6 @@ Class Uc_02MainAplicacion
                     End Using
 
             End Select
-
-            ' Reached only when nothing was thrown above.
-            SourceCancellationToken.Dispose()
 
         Catch ex As Exception
             '///////////////////////////////////////////////////////////////////////////////////////////////////////////
@@ -159,6 +160,8 @@ Class Uc_02MainAplicacion
             ' del lanzamieto de excepciones para modo release
             My.Application.WriteEntryError(ex.Message)
 
+        Finally
+            fuente.Dispose()
         End Try
 
         ' Runs after success and after any handled failure, so the total always reflects the

@@ -274,7 +274,7 @@ Partial Public Class Uc_FormatoFechaHora : Inherits UserControl
                 Next
 
                 If existe Then
-                    ComboFormatoEspecificoFechaHora.SelectedValue = value
+                    ComboFormatoEspecificoFechaHora.SelectedIndex = i
                 Else : ComboFormatoEspecificoFechaHora.Text = value
                 End If
 

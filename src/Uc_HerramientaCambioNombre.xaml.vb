@@ -576,10 +576,10 @@ Public Class Uc_HerramientaCambioNombre
 
         For Each objItemUnaImagen In Me.ZColeccionObservableOfItemUnaImagen
 
-            ' This runs over every item, renamed or not, making the new name the current one. It
-            ' then clears IsSelected and IsUnNombreValido, so a second Aceptar renames nothing
-            ' until items are selected again.
-            objItemUnaImagen.NombreFicheroORIGINAL = objItemUnaImagen.NombreFicheroMODIFICADO.Clone
+            ' Only a renamed item, selected and valid, takes its new name as the current one. Every
+            ' item then has IsSelected and IsUnNombreValido cleared, so a second Aceptar renames
+            ' nothing until items are selected again.
+            If objItemUnaImagen.IsSelected AndAlso objItemUnaImagen.IsUnNombreValido Then objItemUnaImagen.NombreFicheroORIGINAL = objItemUnaImagen.NombreFicheroMODIFICADO.Clone
 
             objItemUnaImagen.IsSelected = False
             objItemUnaImagen.IsUnNombreValido = False
@@ -853,10 +853,8 @@ Public Class Uc_HerramientaCambioNombre
             If objFotoSeleccionada Is Nothing Then Return
 
             ' Removing only clears IsSelected, so the item stays in the collection. Both lists are
-            ' then rebuilt from the selected items, so it vanishes from both. Its new name goes back
-            ' to its own, as the update after the rename makes every item's new name its current one.
+            ' then rebuilt from the selected items, so it vanishes from both.
             objFotoSeleccionada.IsSelected = False
-            objFotoSeleccionada.NombreFicheroMODIFICADO = objFotoSeleccionada.NombreFicheroORIGINAL.Clone
 
 
             '' coloco los nombres de los ficheros nuevos
@@ -977,7 +975,6 @@ Public Class Uc_HerramientaCambioNombre
 
         If Me.ZColeccionObservableOfItemUnaImagen Is Nothing Then Return False
         If Me.ZColeccionObservableOfItemUnaImagen.Count = 0 Then Return False
-        If Me.ZColeccionObservableOfItemUnaImagen.Count = 1 Then Return True
 
 
         ' Every flag is reset to True first so flags from an earlier call do not linger.

@@ -21,7 +21,7 @@ Namespace LayerAccesoDatos
         End If
     End Sub
     Public Sub New(ByVal innerException As Exception)
-        MyBase.New(innerException.Message, innerException)
+        MyBase.New(innerException?.Message, innerException)
         If innerException Is Nothing Then
             Throw New ArgumentException("Falta el objeto 'Exception' que contiene el error", innerException)
         End If

@@ -258,6 +258,8 @@ Public Class ImagenCalculaMiniaturaCqs
             ' match the file's place in the project.
             objBitmapImage.UriSource = uri
             objBitmapImage.EndInit()
+            ' Frozen like the decoded thumbnail, so it can be shown from another thread.
+            objBitmapImage.Freeze()
 
             Return objBitmapImage
 

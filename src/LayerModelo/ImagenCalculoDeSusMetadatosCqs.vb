@@ -390,7 +390,7 @@ Public Class ImagenCalculoDeSusMetadatosCqs
                 End If
 
                 If Me.UnaImagen IsNot Nothing Then
-                    UnaImagen = Nothing
+                    campoUnaImagen = Nothing
                 End If
             End If
 

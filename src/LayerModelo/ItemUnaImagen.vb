@@ -103,8 +103,8 @@ Public Class ItemUnaImagen
 
     ''' <summary>
     ''' Returns Nothing, not an empty string, in three cases: there is no name, there is no
-    ''' FileInfo, or CreationTimeUtc equals DateTime.MinValue. The UTC time is passed to the
-    ''' formatter as it is.
+    ''' FileInfo, or the file does not exist, when CreationTimeUtc reads 1601-01-01. The UTC time
+    ''' is passed to the formatter as it is.
     ''' </summary>
     Public ReadOnly Property NombreFicheroORIGINALFechaCreacion As String
 
@@ -117,7 +117,7 @@ Public Class ItemUnaImagen
                 Return Nothing
             End If
 
-            If Me.ObjetoContenidoNombreFicheroORIGINAL.NombreFicheroFileInfo.CreationTimeUtc = DateTime.MinValue Then
+            If Me.ObjetoContenidoNombreFicheroORIGINAL.NombreFicheroFileInfo.CreationTimeUtc = DateTime.FromFileTimeUtc(0) Then
                 Return Nothing
             End If
             Dim objIso8601FechasMasHorasCompleta As New Dll_Wpf_UC_Libreria_2020.Util.Fechas.Iso8601FechasMasHorasCompleta
@@ -306,8 +306,8 @@ Public Class ItemUnaImagen
 #Region "Constructores & Factory"
 
     ''' <summary>
-    ''' Leaves both names Nothing, and so do CreateNew and Empty. Name and ToString allow that, but
-    ''' Reset, IsEmpty, FromClone and ToClone read the names without checking.
+    ''' Leaves both names Nothing, and so do CreateNew and Empty. Name, ToString, FromClone and
+    ''' ToClone allow that, but Reset and IsEmpty read the names without checking.
     ''' </summary>
     Protected Sub New()
 
@@ -427,8 +427,8 @@ Public Class ItemUnaImagen
         Me.campoExifWidth = paramObjetoItemUnaImagen.campoExifWidth
         Me.campoExifHeight = paramObjetoItemUnaImagen.campoExifHeight
 
-        Me.ObjetoContenidoNombreFicheroORIGINAL = paramObjetoItemUnaImagen.ObjetoContenidoNombreFicheroORIGINAL.Clone() ' As NombreDeFichero2020
-        Me.ObjetoContenidoNombreFicheroMODIFICADO = paramObjetoItemUnaImagen.ObjetoContenidoNombreFicheroMODIFICADO.Clone()
+        Me.ObjetoContenidoNombreFicheroORIGINAL = paramObjetoItemUnaImagen.ObjetoContenidoNombreFicheroORIGINAL?.Clone() ' As NombreDeFichero2020
+        Me.ObjetoContenidoNombreFicheroMODIFICADO = paramObjetoItemUnaImagen.ObjetoContenidoNombreFicheroMODIFICADO?.Clone()
 
         Me.campoImagenMiniatura = paramObjetoItemUnaImagen.campoImagenMiniatura
     End Sub   ' FromClone(paramObjetoItemUnaImagen As ItemUnaImagen) 
@@ -457,8 +457,8 @@ Public Class ItemUnaImagen
             objItemUnaImagen.campoExifWidth = Me.campoExifWidth
             objItemUnaImagen.campoExifHeight = Me.campoExifHeight
 
-            objItemUnaImagen.ObjetoContenidoNombreFicheroORIGINAL = Me.ObjetoContenidoNombreFicheroORIGINAL.Clone
-            objItemUnaImagen.ObjetoContenidoNombreFicheroMODIFICADO = Me.ObjetoContenidoNombreFicheroMODIFICADO.Clone
+            objItemUnaImagen.ObjetoContenidoNombreFicheroORIGINAL = Me.ObjetoContenidoNombreFicheroORIGINAL?.Clone
+            objItemUnaImagen.ObjetoContenidoNombreFicheroMODIFICADO = Me.ObjetoContenidoNombreFicheroMODIFICADO?.Clone
 
             objItemUnaImagen.campoImagenMiniatura = Me.campoImagenMiniatura
 

@@ -204,13 +204,13 @@ Namespace LayerModelo
           ' informo del PORCENTAJE
           If Me.Progress IsNot Nothing Then
             campoPorcentajeTextoInformacion = "[Carga datos imágenes] Terminado porque los datos de entrada no son correctos"
-            ProcentajeEvent.Valor100Por100 = CLng(Me.ListaFicherosInicialFI.Count)
+            ProcentajeEvent.Valor100Por100 = CLng(If(Me.ListaFicherosInicialFI?.Count, 0))
             ProcentajeEvent.ValorParcial = 0
             ProcentajeEvent.Identificador = Me.campoPorcentajeTextoInformacion
             Me.Progress.Report(ProcentajeEvent)
           End If
 
-          Me.TaskStatus = TaskStatus.Faulted
+          If Not Me.TokenCancelacion.IsCancellationRequested Then Me.TaskStatus = TaskStatus.Faulted
 
           Exit Sub
         End If
@@ -460,10 +460,6 @@ Namespace LayerModelo
 
           Next
 
-          '-----------
-          ' Actualizo la variable con los contenidos ya definitivos
-          _ListaItemUnaImagenFinal = LocListaItemUnaImagenFinal
-
           '------
           ' El trabajo ha terminado , me deshago de los recursos utilizados
 
@@ -471,6 +467,10 @@ Namespace LayerModelo
           MiImagenCalculoDeSusMetadatos.Dispose()
 
         End If
+
+        '-----------
+        ' Actualizo la variable con los contenidos ya definitivos, también cuando no hay imágenes
+        _ListaItemUnaImagenFinal = LocListaItemUnaImagenFinal
 
         '------------------
         ' acabado
@@ -514,11 +514,12 @@ Namespace LayerModelo
           Me.Progress.Report(ProcentajeEvent)
         End If
 
-        Log.WriteEntryError(sErr)
+        Log?.WriteEntryError(sErr)
         ' The same error text also goes to the application-wide log, so it is kept even when
         ' SeEscribeElLog is False.
         My.Application.WriteEntryError(sErr)
 
+        If MyResultadoValidacionPersonalizada Is Nothing Then _MyResultadoValidacionPersonalizada = Dll_Wpf_UC_Libreria_2020.Util.Ficheros.Busquedas.ResultadoValidacionPersonalizada.CreateNew
         MyResultadoValidacionPersonalizada.IsValid = False
         MyResultadoValidacionPersonalizada.TipoProblema = Dll_Wpf_UC_Libreria_2020.Util.Ficheros.Busquedas.TipoProblemaValidacionE.ProblemaExcepcion
         MyResultadoValidacionPersonalizada.DescripcionProblema = sErr

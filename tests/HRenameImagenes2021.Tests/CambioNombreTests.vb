@@ -170,12 +170,18 @@ Public Class CambioNombreTests
         Dim coleccion = Imagenes(ruta, 2)
         File.WriteAllText(Path.Combine(ruta, $"Viaje_002_{Date.Parse(FechaToma):yyyy_MM_dd}.jpg"), "")
         Rechaza("D) PROBLEMA: Ficheros nuevos", coleccion, AddressOf ElegirViajeSecuenciaFecha)
+        ' The same with one image alone.
+        ruta = Carpeta("a.jpg")
+        coleccion = Imagenes(ruta, 1)
+        File.WriteAllText(Path.Combine(ruta, $"Viaje_001_{Date.Parse(FechaToma):yyyy_MM_dd}.jpg"), "")
+        Rechaza("D) PROBLEMA: Ficheros nuevos", coleccion, AddressOf ElegirViajeSecuenciaFecha)
 
-        ' Backup asked with no folder, or into the images' own folder.
+        ' Backup asked with its folder cleared, or into the images' own folder.
         Rechaza("E) ", Imagenes(Carpeta("a.jpg", "b.jpg"), 2),
                 Sub(c)
                     ElegirViajeSecuenciaFecha(c)
                     c.ControlCopiaSeguridad.ZCheckBoxHacerCopiasDeSeguridad = True
+                    c.ControlCopiaSeguridad.ZDirectorioDondeSeHaceLaCopia = Nothing
                 End Sub)
         Dim origen = Carpeta("a.jpg", "b.jpg")
         Rechaza("D) PROBLEMA: LA RUTA", Imagenes(origen, 2),

@@ -1,5 +1,6 @@
 Imports System.Collections.ObjectModel
 Imports System.Threading
+Imports System.Windows.Controls.Primitives
 Imports Dll_Wpf_UC_Libreria_2020.Util.Ficheros.Busquedas
 Imports Dll_Wpf_UC_Libreria_2020.Util.Numeros
 
@@ -38,6 +39,55 @@ Public Class CargaImagenesTests
     End Sub
 
     <Fact>
+    Public Sub BuscarOtraCarpetaDuranteLaCarga_CancelaLaPrimeraYMuestraLaSegunda()
+        ' Larger photos, so each load lasts; the second folder's load outlasts the rest of the first's.
+        Dim primera = CarpetaConFotos(800, Enumerable.Range(1, 20).Select(Function(i) $"p{i}.jpg").ToArray())
+        Dim segunda = CarpetaConFotos(800, Enumerable.Range(1, 60).Select(Function(i) $"s{i}.jpg").ToArray())
+        ' The waits below hold a pool thread: the second search must not queue behind it.
+        ThreadPool.SetMinThreads(8, 8)
+        Dim registro = Path.Combine(AppContext.BaseDirectory, "H_RenameImagenes2021.log")
+        Dim errores = If(File.Exists(registro), File.ReadAllText(registro), "")
+        Dim vista As Uc_02MainAplicacion = Nothing
+        Sta.Run(Sub()
+                    vista = New Uc_02MainAplicacion()
+                    Dim busqueda = vista.ControlBusquedaFicheros
+                    Dim otra = False
+                    ' The second search starts as the first folder's first thumbnail is reported.
+                    busqueda.AddHandler(TextBoxBase.TextChangedEvent, New TextChangedEventHandler(
+                        Sub()
+                            If otra OrElse Not busqueda.ZAccesoTextBoxInformacionText.Contains("Miniatura generada") Then Return
+                            otra = True
+                            busqueda.ZDirectorio = segunda.FullName
+                            busqueda.Buscar()
+                        End Sub))
+                    busqueda.ZDirectorio = primera.FullName
+                    busqueda.Buscar()
+                End Sub)
+        Esperar(Function() vista.coleccionObservable.Count = 60 AndAlso vista.textBoxNumeroImagenesTotales.Text = "60")
+        Sta.Procesar()
+        Sta.Run(Sub() Assert.All(vista.coleccionObservable, Sub(i) Assert.StartsWith("s", i.Name)))
+        Assert.Equal(errores, If(File.Exists(registro), File.ReadAllText(registro), ""))
+    End Sub
+
+    <Fact>
+    Public Sub Director_DosVecesSobreUnFicheroQueNoSeLee()
+        Sta.Procesar()
+        Dim carpeta = CarpetaNueva()
+        File.WriteAllText(Path.Combine(carpeta.FullName, "roto.jpg"), "no es una imagen")
+        ' Run twice on a worker thread, as the loader runs.
+        Dim director = Task.Run(Function()
+                                    Dim d As New ItemUnaImagenCargaDatosDirector(carpeta.GetFiles().ToList())
+                                    d.ExecuteTrabajo()
+                                    d.ExecuteTrabajo()
+                                    Return d
+                                End Function).Result
+        ' The file can't be read: its thumbnail is the error image, which the window's thread can show.
+        Dim item = director.ListaImagenesFinalOfItemUnaImagen(0)
+        Sta.Run(Sub() Assert.Same(item.ImagenMiniatura, New Image With {.Source = item.ImagenMiniatura}.Source))
+        Assert.Single(director.ListaImagenesFinalOfItemUnaImagen)
+    End Sub
+
+    <Fact>
     Public Sub Cargador_CancelacionErrorYListaVacia()
         ' The program's Application is running, as it always is when the loader runs: its error path writes to the program's log.
         Sta.Procesar()
@@ -59,21 +109,46 @@ Public Class CargaImagenesTests
         Assert.Contains("progreso roto", File.ReadAllText(Path.Combine(AppContext.BaseDirectory, "H_RenameImagenes2021.log")))
         Assert.False(cargador.IsBusy)
 
-        cargador = New ItemUnaImagenCargaDatosDirectorTask(New ObservableCollection(Of FileInfo)())
+        ' An error before the run's log and result exist: the report on empty input fails.
+        cargador = New ItemUnaImagenCargaDatosDirectorTask(New ObservableCollection(Of FileInfo)(), New ProgresoQueFalla(1), New CancellationToken())
+        cargador.ExecuteTrabajo()
+        Assert.Equal(TipoProblemaValidacionE.ProblemaExcepcion, cargador.MyResultadoValidacionPersonalizada.TipoProblema)
+
+        ' No list at all, with a progress object, is reported as wrong input.
+        cargador = New ItemUnaImagenCargaDatosDirectorTask(CType(Nothing, List(Of FileInfo)), New ProgresoQueFalla(), New CancellationToken())
         cargador.ExecuteTrabajo()
         Assert.Equal(TaskStatus.Faulted, cargador.TaskStatus)
         Assert.Empty(cargador.ListaItemUnaImagenFinal)
+
+        ' Run again on files that hold no image, the run publishes an empty list.
+        Dim lista = CarpetaConFotos("a.jpg", "nota.txt").GetFiles().OrderBy(Function(f) f.Name).ToList()
+        cargador = New ItemUnaImagenCargaDatosDirectorTask(lista)
+        cargador.ExecuteTrabajo()
+        Assert.Single(cargador.ListaItemUnaImagenFinal)
+        lista.RemoveAt(0)
+        cargador.ExecuteTrabajo()
+        Assert.Equal(TaskStatus.RanToCompletion, cargador.TaskStatus)
+        Assert.Empty(cargador.ListaItemUnaImagenFinal)
+
+        ' An item without names, as CreateNew makes it, is copied like any other.
+        Assert.Equal("", CType(ItemUnaImagen.CreateNew().Clone(), ItemUnaImagen).ToString())
+        Assert.Equal("", New ItemUnaImagen(ItemUnaImagen.CreateNew()).ToString())
     End Sub
 
     Private Class ProgresoQueFalla
         Implements IProgress(Of PorcentajeRealizadoEventArgs)
 
         Private informes As Integer
+        Private ReadOnly falla As Integer
 
-        ''' <summary>The first report on an image fails; the error path's own report then goes through.</summary>
+        ''' <summary>By default the first report on an image fails; the error path's own report then goes through.</summary>
+        Public Sub New(Optional falla As Integer = 3)
+            Me.falla = falla
+        End Sub
+
         Public Sub Report(value As PorcentajeRealizadoEventArgs) Implements IProgress(Of PorcentajeRealizadoEventArgs).Report
             informes += 1
-            If informes = 3 Then Throw New IOException("progreso roto")
+            If informes = falla Then Throw New IOException("progreso roto")
         End Sub
     End Class
 

@@ -71,14 +71,21 @@ Friend Module Ficheros
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "HRename_" & Guid.NewGuid().ToString("N")))
     End Function
 
-    ''' <summary>A new folder holding the named files: text in a .txt file, and a small JPEG made with WPF's encoder under any other name.</summary>
+    ''' <summary>A new folder holding the named files: text in a .txt file, and a small JPEG of grey noise made with WPF's encoder under any other name.</summary>
     Friend Function CarpetaConFotos(ParamArray nombres() As String) As DirectoryInfo
+        Return CarpetaConFotos(64, nombres)
+    End Function
+
+    ''' <summary>The same, with JPEGs <paramref name="ancho"/> pixels wide.</summary>
+    Friend Function CarpetaConFotos(ancho As Integer, ParamArray nombres() As String) As DirectoryInfo
         Dim carpeta = CarpetaNueva()
         For Each nombre In nombres
             Dim ruta = Path.Combine(carpeta.FullName, nombre)
             If Not nombre.EndsWith(".txt") Then
+                Dim pixeles = New Byte(ancho * (ancho * 3 \ 4) - 1) {}
+                Call New Random(ancho).NextBytes(pixeles)
                 Dim codificador As New JpegBitmapEncoder()
-                codificador.Frames.Add(BitmapFrame.Create(BitmapSource.Create(64, 48, 96, 96, PixelFormats.Gray8, Nothing, New Byte(64 * 48 - 1) {}, 64)))
+                codificador.Frames.Add(BitmapFrame.Create(BitmapSource.Create(ancho, ancho * 3 \ 4, 96, 96, PixelFormats.Gray8, Nothing, pixeles, ancho)))
                 Using fichero = File.Create(ruta)
                     codificador.Save(fichero)
                 End Using

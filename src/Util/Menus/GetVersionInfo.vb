@@ -235,12 +235,12 @@ Namespace Util.Menus
             End Set
         End Property
 
-        <Global.System.Configuration.UserScopedSettingAttribute(), Global.System.Configuration.SettingsDescriptionAttribute("Valor de la propiedad [Background] del formulario "), Global.System.Configuration.DefaultSettingValueAttribute("System.Windows.Media.Colors")>
-        Public Property WindowBackgroundColor() As Media.Colors
+        <Global.System.Configuration.UserScopedSettingAttribute(), Global.System.Configuration.SettingsDescriptionAttribute("Valor de la propiedad [Background] del formulario "), Global.System.Configuration.DefaultSettingValueAttribute("White")>
+        Public Property WindowBackgroundColor() As Media.Color
             Get
-                Return DirectCast(Me("WindowBackgroundColor"), Media.Colors)
+                Return DirectCast(Me("WindowBackgroundColor"), Media.Color)
             End Get
-            Set(value As Media.Colors)
+            Set(value As Media.Color)
                 Me("WindowBackgroundColor") = value
             End Set
         End Property

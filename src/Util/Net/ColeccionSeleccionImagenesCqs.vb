@@ -144,6 +144,8 @@ Public Class ColeccionSeleccionImagenesCqs
                 swUna.Flush()
                 msgLocal = swUna.ToString
             End Using
+            log.WriteEntryError(msgLocal)
+            Throw
         Finally
             ' Runs on every path, including the early Exit Sub for empty input.
             log.Close()
