@@ -11,6 +11,9 @@ out=${WINE_OUT:-/tmp/wine-out/$name}
 export WINEPREFIX=${WINEPREFIX:-${HOME:-/root}/.wine-hrename} WINEARCH=win64 WINEDEBUG=-all
 # .NET's W^X double mapping breaks under Wine: finalizing dynamic methods crashes the runtime.
 export DOTNET_EnableWriteXorExecute=0
+# A pool thread that made a WPF image owns a message window; Wine runs its window procedure when the
+# idle thread retires (after 20 s), after .NET has let go of the thread: the runtime aborts. Keep them.
+export DOTNET_ThreadPool_ThreadTimeoutMs=-1
 WINE=/usr/lib/wine/wine64 WINESERVER=/usr/lib/wine/wineserver64
 log() { echo "[wine.sh ${SECONDS}s] $*" >&2; }
 

@@ -286,8 +286,8 @@ Public Class ImagenCalculaMiniaturaCqs
     End Property
 
     ''' <summary>
-    ''' Marks itself disposed first, so repeat calls do nothing. Only NombreFichero is disposed; the
-    ''' bitmaps are just released.
+    ''' Marks itself disposed first, so repeat calls do nothing. NombreFichero, the caller's own name
+    ''' object, and the bitmaps are just released.
     ''' </summary>
     Protected Overridable Sub Dispose(paramQuienMeLLama As Boolean)
         If Not Me.campoDisposedValue Then
@@ -311,7 +311,6 @@ Public Class ImagenCalculaMiniaturaCqs
 
 
                 If Me.NombreFichero IsNot Nothing Then
-                    Me.NombreFichero.Dispose()
                     Me.NombreFichero = Nothing
                 End If
 

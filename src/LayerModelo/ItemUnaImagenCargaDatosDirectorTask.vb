@@ -406,12 +406,13 @@ Namespace LayerModelo
             MiImagenCalculaMiniatura.ExecuteTrabajo()
 
             ' A failed thumbnail does not stop the image. The Exif step still runs, and the item
-            ' keeps only its file data.
+            ' shows the error image, frozen like any thumbnail made here.
             If MiImagenCalculaMiniatura.IsValid Then
               Me.Contadores.ZSumarUno("ImagenMiniatura_Ok")
               UnaImagen.ImagenMiniatura = MiImagenCalculaMiniatura.GetImagenMiniatura
             Else
               Me.Contadores.ZSumarUno("ImagenMiniatura_Error")
+              UnaImagen.ImagenMiniatura = MiImagenCalculaMiniatura.GetImagenMiniaturaError
             End If
 
             ' Mensaje de avance del proceso 

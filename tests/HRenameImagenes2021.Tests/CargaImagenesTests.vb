@@ -120,12 +120,18 @@ Public Class CargaImagenesTests
         Assert.Equal(TaskStatus.Faulted, cargador.TaskStatus)
         Assert.Empty(cargador.ListaItemUnaImagenFinal)
 
-        ' Run again on files that hold no image, the run publishes an empty list.
-        Dim lista = CarpetaConFotos("a.jpg", "nota.txt").GetFiles().OrderBy(Function(f) f.Name).ToList()
+        ' A file that can't be read, last in the list, keeps its name and shows the error image.
+        Dim carpeta = CarpetaConFotos("a.jpg", "nota.txt")
+        File.WriteAllText(Path.Combine(carpeta.FullName, "roto.jpg"), "no es una imagen")
+        Dim lista = carpeta.GetFiles().OrderBy(Function(f) f.Name).ToList()
         cargador = New ItemUnaImagenCargaDatosDirectorTask(lista)
         cargador.ExecuteTrabajo()
-        Assert.Single(cargador.ListaItemUnaImagenFinal)
-        lista.RemoveAt(0)
+        Assert.Equal({"a.jpg", "roto.jpg"}, cargador.ListaItemUnaImagenFinal.Select(Function(i) i.Name))
+        Dim roto = cargador.ListaItemUnaImagenFinal(1).ImagenMiniatura
+        Sta.Run(Sub() Assert.Same(roto, New Image With {.Source = roto}.Source))
+
+        ' Run again on files that hold no image, the run publishes an empty list.
+        lista.RemoveAll(Function(f) f.Extension = ".jpg")
         cargador.ExecuteTrabajo()
         Assert.Equal(TaskStatus.RanToCompletion, cargador.TaskStatus)
         Assert.Empty(cargador.ListaItemUnaImagenFinal)

@@ -28,6 +28,8 @@ Namespace Util.Log
         Implements ILogSencillo2020
 
         Private ReadOnly FicheroLog As FileInfo
+        ' Tasks of the program may write to the same file at once: one line at a time.
+        Private Shared ReadOnly Escritura As New Object
 
         Public Sub New(nombreRutina As String)
             Me.New(New FileInfo(Path.Combine(AppContext.BaseDirectory, nombreRutina & ".log")))
@@ -38,7 +40,9 @@ Namespace Util.Log
         End Sub
 
         Public Sub WriteEntry(mensaje As String) Implements ILogSencillo2020.WriteEntry
-            File.AppendAllText(FicheroLog.FullName, $"{Date.Now:yyyy-MM-dd HH:mm:ss} {mensaje}{Environment.NewLine}", Encoding.UTF8)
+            SyncLock Escritura
+                File.AppendAllText(FicheroLog.FullName, $"{Date.Now:yyyy-MM-dd HH:mm:ss} {mensaje}{Environment.NewLine}", Encoding.UTF8)
+            End SyncLock
         End Sub
 
         Public Sub WriteEntry(formato As String, ParamArray args() As Object) Implements ILogSencillo2020.WriteEntry
