@@ -11,7 +11,7 @@ Partial Public Class MainWindowTres
     Inherits Window
 
     ''' <summary>
-    ''' InitializeComponent creates Uc_00MainAplicacion and the named menu items from the XAML.
+    ''' InitializeComponent creates Uc_02MainAplicacion and the named menu items from the XAML.
     ''' Every handler below, and the settings read at initialization, depend on those fields
     ''' existing.
     ''' </summary>
@@ -45,7 +45,7 @@ Partial Public Class MainWindowTres
 #End Region '/FIN REGION EVENTOS GENERALES DE LA VENTANA
 
     Private Sub ButtonCancelar_Click(sender As Object, e As RoutedEventArgs) Handles ButtonCancelar.Click
-        Uc_00MainAplicacion.CancelarCarga()
+        Uc_02MainAplicacion.CancelarCarga()
     End Sub
 
 #Region "Almacenar datos de preferencias"
@@ -85,7 +85,7 @@ Partial Public Class MainWindowTres
                 WindowState = ficheroIni.GetInt32(nombreSeccion, NameOf(WindowState), 0)
             End Using
             '
-            Uc_00MainAplicacion.LeerDatosDeIni()
+            Uc_02MainAplicacion.LeerDatosDeIni()
         Catch ex As Exception
             ' The original exception is kept as InnerException, and the new message wraps its
             ' text between "---" and " /Eof" lines. The error is rethrown, not swallowed, so a
@@ -127,7 +127,7 @@ Partial Public Class MainWindowTres
                 ficheroIni.Flush()
             End Using
             '
-            Uc_00MainAplicacion.GuardarDatosEnIni()
+            Uc_02MainAplicacion.GuardarDatosEnIni()
         Catch ex As Exception
             ' This uses the same wrapping as the reader. Because it runs inside Closing, a
             ' failure here propagates out of the close request.
@@ -167,12 +167,12 @@ Partial Public Class MainWindowTres
 
 #Region "Acciones Elementos de Menú Archivo "
     Private Sub MenuFicheroNewCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.AccionDeMenuNuevo()
+        Uc_02MainAplicacion.AccionDeMenuNuevo()
         e.Handled = True
     End Sub
 
     Private Sub MenuFicheroOpenCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.ZOpenBusquedaFicherosDialog()
+        Uc_02MainAplicacion.ZOpenBusquedaFicherosDialog()
         e.Handled = True
     End Sub
 
@@ -212,7 +212,7 @@ Partial Public Class MainWindowTres
     ''' <param name="e"></param>
     Private Sub MenuEdicionCopyCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
         Dim colorigen As New System.Collections.Specialized.StringCollection()
-        For Each lg In Uc_00MainAplicacion.coleccionObservable.ToListIsSelectedTrue()
+        For Each lg In Uc_02MainAplicacion.coleccionObservable.ToListIsSelectedTrue()
             colorigen.Add(lg.NombreFicheroORIGINAL.FullName) 'origen, su uri
         Next
         Clipboard.Clear() 'Limpiar el Portapapeles
@@ -226,7 +226,7 @@ Partial Public Class MainWindowTres
     Private Sub MenuEdicionCopyCmd_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
         ' WPF requeries CanExecute after input and focus changes, so these handlers run often
         ' and should stay light. This one is disabled while no file is selected.
-        If (Uc_00MainAplicacion.coleccionObservable.CountTodosLosFicherosSeleccionados() = 0) Then
+        If (Uc_02MainAplicacion.coleccionObservable.CountTodosLosFicherosSeleccionados() = 0) Then
             e.CanExecute = False
         Else
             e.CanExecute = True
@@ -235,12 +235,12 @@ Partial Public Class MainWindowTres
     End Sub
 
     Private Sub MenuEdicionOrdenarPorFechaDeTomaCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.ExecuteOrdenarPorFechas()
+        Uc_02MainAplicacion.ExecuteOrdenarPorFechas()
     End Sub
     Private Sub MenuEdicionOrdenarPorFechaDeTomaCmd_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
         ' Sorting, Select all and the JPG and RAW filters need at least one loaded file.
         ' Clearing and inverting the selection need at least one selected file.
-        If (Uc_00MainAplicacion.coleccionObservable.Count = 0) Then
+        If (Uc_02MainAplicacion.coleccionObservable.Count = 0) Then
             e.CanExecute = False
         Else
             e.CanExecute = True
@@ -249,10 +249,10 @@ Partial Public Class MainWindowTres
     End Sub
 
     Private Sub MenuEdicionSelectAllCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.ExecuteSelectAll()
+        Uc_02MainAplicacion.ExecuteSelectAll()
     End Sub
     Private Sub MenuEdicionSelectAllCmd_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
-        If (Uc_00MainAplicacion.coleccionObservable.Count = 0) Then
+        If (Uc_02MainAplicacion.coleccionObservable.Count = 0) Then
             e.CanExecute = False
         Else
             e.CanExecute = True
@@ -261,10 +261,10 @@ Partial Public Class MainWindowTres
     End Sub
 
     Private Sub MenuEdicionQuitarSeleccionCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.UnselectAll()
+        Uc_02MainAplicacion.UnselectAll()
     End Sub
     Private Sub MenuEdicionQuitarSeleccionCmd_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
-        If (Uc_00MainAplicacion.coleccionObservable.CountTodosLosFicherosSeleccionados() = 0) Then
+        If (Uc_02MainAplicacion.coleccionObservable.CountTodosLosFicherosSeleccionados() = 0) Then
             e.CanExecute = False
         Else
             e.CanExecute = True
@@ -273,11 +273,11 @@ Partial Public Class MainWindowTres
     End Sub
 
     Private Sub MenuEdicionInvertirSeleccionCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.ExecuteInvertirSeleccion()
+        Uc_02MainAplicacion.ExecuteInvertirSeleccion()
     End Sub
     Private Sub MenuEdicionInvertirSeleccionCmd_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
         ' Invert is disabled while nothing is selected, even when files are loaded.
-        If (Uc_00MainAplicacion.coleccionObservable.CountTodosLosFicherosSeleccionados() = 0) Then
+        If (Uc_02MainAplicacion.coleccionObservable.CountTodosLosFicherosSeleccionados() = 0) Then
             e.CanExecute = False
         Else
             e.CanExecute = True
@@ -285,10 +285,10 @@ Partial Public Class MainWindowTres
         e.Handled = True
     End Sub
     Private Sub MenuEdicionSeleccionarSoloImagenesJPGCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.ExecuteSeleccionarSoloImagenesJPG()
+        Uc_02MainAplicacion.ExecuteSeleccionarSoloImagenesJPG()
     End Sub
     Private Sub MenuEdicionSeleccionarSoloImagenesJPGCmd_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
-        If (Uc_00MainAplicacion.coleccionObservable.Count = 0) Then
+        If (Uc_02MainAplicacion.coleccionObservable.Count = 0) Then
             e.CanExecute = False
         Else
             e.CanExecute = True
@@ -297,10 +297,10 @@ Partial Public Class MainWindowTres
     End Sub
 
     Private Sub MenuEdicionSeleccionarSoloImagenesRaw_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.ExecuteSeleccionarSoloImagenesRAW()
+        Uc_02MainAplicacion.ExecuteSeleccionarSoloImagenesRAW()
     End Sub
     Private Sub MenuEdicionSeleccionarSoloImagenesRaw_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
-        If (Uc_00MainAplicacion.coleccionObservable.Count = 0) Then
+        If (Uc_02MainAplicacion.coleccionObservable.Count = 0) Then
             e.CanExecute = False
         Else
             e.CanExecute = True
@@ -314,7 +314,7 @@ Partial Public Class MainWindowTres
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     Private Sub MenuEdicionCambioNombresImagenesCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.ExecuteButtonCambioDeNombre() 'Ejecutar cambio de nombres
+        Uc_02MainAplicacion.ExecuteButtonCambioDeNombre() 'Ejecutar cambio de nombres
     End Sub
     ''' <summary>
     ''' Se habilita si hay algún fichero seleccionado 
@@ -322,7 +322,7 @@ Partial Public Class MainWindowTres
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     Private Sub MenuEdicionCambioNombresImagenesCmd_CanExecute(sender As Object, e As System.Windows.Input.CanExecuteRoutedEventArgs)
-        e.CanExecute = Uc_00MainAplicacion.CanExecuteHayFotosSeleccionadasEnElControl()
+        e.CanExecute = Uc_02MainAplicacion.CanExecuteHayFotosSeleccionadasEnElControl()
         e.Handled = True
     End Sub
 #End Region '/Acciones Elementos de Menú Edición
@@ -334,7 +334,7 @@ Partial Public Class MainWindowTres
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     Private Sub BusquedaFicherosExpandirContraer_Click(sender As Object, e As RoutedEventArgs)
-        Uc_00MainAplicacion.ZExpandirContraerControlBusquedaFicheros()
+        Uc_02MainAplicacion.ZExpandirContraerControlBusquedaFicheros()
     End Sub
     ''' <summary>
     ''' Ejecutar funcion para expandir/contraer la barra de botones
@@ -342,7 +342,7 @@ Partial Public Class MainWindowTres
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     Private Sub BarraBotonesExpandirContraer_Click(sender As Object, e As RoutedEventArgs)
-        Uc_00MainAplicacion.ZExpandirContraerBarraBotones()
+        Uc_02MainAplicacion.ZExpandirContraerBarraBotones()
     End Sub
     ''' <summary>
     ''' Ejecutar funcion para expandir/contraer la barra de status o información
@@ -350,7 +350,7 @@ Partial Public Class MainWindowTres
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     Private Sub BarraInformacionExpandirContraer_Click(sender As Object, e As RoutedEventArgs)
-        Uc_00MainAplicacion.ZExpandirContraerBarraStatus()
+        Uc_02MainAplicacion.ZExpandirContraerBarraStatus()
     End Sub
 #End Region '/FIN Manejo de los elementos de menú, no comandos"
 
@@ -368,7 +368,7 @@ Partial Public Class MainWindowTres
         MenuMiniaturasOrdenarAscendenteNone.IsChecked = True
         ' The sort direction is handed to the control's combo box; this handler does not sort
         ' anything itself.
-        Uc_00MainAplicacion.ComboBoxOrdenacionAscendente1.ZValorEnumeracion = SortOrderE.None
+        Uc_02MainAplicacion.ComboBoxOrdenacionAscendente1.ZValorEnumeracion = SortOrderE.None
         e.Handled = True
     End Sub
     ''' <summary>
@@ -379,7 +379,7 @@ Partial Public Class MainWindowTres
     Private Sub MenuMiniaturasOrdenarAscendente_Click(sender As Object, e As RoutedEventArgs)
         MenusCheckedFalseOrdenarAscendente()
         MenuMiniaturasOrdenarAscendente.IsChecked = True
-        Uc_00MainAplicacion.ComboBoxOrdenacionAscendente1.ZValorEnumeracion = SortOrderE.Ascendente
+        Uc_02MainAplicacion.ComboBoxOrdenacionAscendente1.ZValorEnumeracion = SortOrderE.Ascendente
         e.Handled = True
     End Sub
     ''' <summary>
@@ -390,7 +390,7 @@ Partial Public Class MainWindowTres
     Private Sub MenuMiniaturasOrdenarDescendente_Click(sender As Object, e As RoutedEventArgs)
         MenusCheckedFalseOrdenarAscendente()
         MenuMiniaturasOrdenarDescendente.IsChecked = True
-        Uc_00MainAplicacion.ComboBoxOrdenacionAscendente1.ZValorEnumeracion = SortOrderE.Descendente
+        Uc_02MainAplicacion.ComboBoxOrdenacionAscendente1.ZValorEnumeracion = SortOrderE.Descendente
         e.Handled = True
     End Sub
     Private Sub MenusCheckedFalseOrdenarAscendente()
@@ -408,7 +408,7 @@ Partial Public Class MainWindowTres
         ' This follows the same pattern as the direction items, applied to the sort key.
         MenusCheckedFalsOrdenarPor()
         MenuMiniaturasOrdenarPorNone.IsChecked = True
-        Uc_00MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.None
+        Uc_02MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.None
         e.Handled = True
     End Sub
     ''' <summary>
@@ -419,7 +419,7 @@ Partial Public Class MainWindowTres
     Private Sub MenuMiniaturasOrdenarNombreArchivo_Click(sender As Object, e As RoutedEventArgs)
         MenusCheckedFalsOrdenarPor()
         MenuMiniaturasOrdenarNombreArchivo.IsChecked = True
-        Uc_00MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.SoloElNombre
+        Uc_02MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.SoloElNombre
         e.Handled = True
     End Sub
     ''' <summary>
@@ -430,7 +430,7 @@ Partial Public Class MainWindowTres
     Private Sub MenuMiniaturasOrdenarExtensión_Click(sender As Object, e As RoutedEventArgs)
         MenusCheckedFalsOrdenarPor()
         MenuMiniaturasOrdenarExtensión.IsChecked = True
-        Uc_00MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.Extension
+        Uc_02MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.Extension
         e.Handled = True
     End Sub
     ''' <summary>
@@ -441,7 +441,7 @@ Partial Public Class MainWindowTres
     Private Sub MenuMiniaturasOrdenarFechaHoraToma_Click(sender As Object, e As RoutedEventArgs)
         MenusCheckedFalsOrdenarPor()
         MenuMiniaturasOrdenarFechaHoraToma.IsChecked = True
-        Uc_00MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifFechaTomaImagen
+        Uc_02MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifFechaTomaImagen
         e.Handled = True
     End Sub
     ''' <summary>
@@ -452,7 +452,7 @@ Partial Public Class MainWindowTres
     Private Sub MenuMiniaturasOrdenarModeloCamara_Click(sender As Object, e As RoutedEventArgs)
         MenusCheckedFalsOrdenarPor()
         MenuMiniaturasOrdenarModeloCamara.IsChecked = True
-        Uc_00MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifEquipoModelo
+        Uc_02MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifEquipoModelo
         e.Handled = True
     End Sub
     ''' <summary>
@@ -463,7 +463,7 @@ Partial Public Class MainWindowTres
     Private Sub MenuMiniaturasOrdenarFabricanteCamara_Click(sender As Object, e As RoutedEventArgs)
         MenusCheckedFalsOrdenarPor()
         MenuMiniaturasOrdenarFabricanteCamara.IsChecked = True
-        Uc_00MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifEquipoFabricante
+        Uc_02MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifEquipoFabricante
         e.Handled = True
     End Sub
     ''' <summary>
@@ -474,7 +474,7 @@ Partial Public Class MainWindowTres
     Private Sub MenuMiniaturasOrdenarVelocidadISO_Click(sender As Object, e As RoutedEventArgs)
         MenusCheckedFalsOrdenarPor()
         MenuMiniaturasOrdenarVelocidadISO.IsChecked = True
-        Uc_00MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifVelocidadISO
+        Uc_02MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifVelocidadISO
         e.Handled = True
     End Sub
     ''' <summary>
@@ -485,7 +485,7 @@ Partial Public Class MainWindowTres
     Private Sub MenuMiniaturasOrdenarVelocidadObturación_Click(sender As Object, e As RoutedEventArgs)
         MenusCheckedFalsOrdenarPor()
         MenuMiniaturasOrdenarVelocidadObturación.IsChecked = True
-        Uc_00MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifTiempoExposicion
+        Uc_02MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifTiempoExposicion
         e.Handled = True
     End Sub
     ''' <summary>
@@ -496,7 +496,7 @@ Partial Public Class MainWindowTres
     Private Sub MenuMiniaturasOrdenarValorApertura_Click(sender As Object, e As RoutedEventArgs)
         MenusCheckedFalsOrdenarPor()
         MenuMiniaturasOrdenarValorApertura.IsChecked = True
-        Uc_00MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifValorAperturaDiafragmaFNumber
+        Uc_02MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifValorAperturaDiafragmaFNumber
         e.Handled = True
     End Sub
     ''' <summary>
@@ -507,7 +507,7 @@ Partial Public Class MainWindowTres
     Private Sub MenuMiniaturasOrdenarDistanciaFocal_Click(sender As Object, e As RoutedEventArgs)
         MenusCheckedFalsOrdenarPor()
         MenuMiniaturasOrdenarDistanciaFocal.IsChecked = True
-        Uc_00MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifDistanciaFocal
+        Uc_02MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.ExifDistanciaFocal
         e.Handled = True
     End Sub
     ''' <summary>
@@ -518,7 +518,7 @@ Partial Public Class MainWindowTres
     Private Sub MenuMiniaturasOrdenarTamañoImagen_Click(sender As Object, e As RoutedEventArgs)
         MenusCheckedFalsOrdenarPor()
         MenuMiniaturasOrdenarTamañoImagen.IsChecked = True
-        Uc_00MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.TamañoImagen
+        Uc_02MainAplicacion.ComboBoxOrdenarPor1.ZValorEnumeracion = OrdenarFotosPorE.TamañoImagen
         e.Handled = True
     End Sub
 
@@ -546,29 +546,29 @@ Partial Public Class MainWindowTres
     Private Sub MenuMiniaturasTamano01Cmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
         ' The number in the command name is not the size applied: Miniaturas_tamaño_01_064
         ' sets 84. Across the six commands the sizes run 84, 126, 168, 252, 384 and 512.
-        Uc_00MainAplicacion.ZTamañoMiniatura = 84
+        Uc_02MainAplicacion.ZTamañoMiniatura = 84
         e.Handled = True
     End Sub
     Private Sub MenuMiniaturasTamano02Cmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.ZTamañoMiniatura = 126
+        Uc_02MainAplicacion.ZTamañoMiniatura = 126
         e.Handled = True
     End Sub
     Private Sub MenuMiniaturasTamano03Cmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.ZTamañoMiniatura = 168
+        Uc_02MainAplicacion.ZTamañoMiniatura = 168
         e.Handled = True
     End Sub
     Private Sub MenuMiniaturasTamano04Cmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.ZTamañoMiniatura = 252
+        Uc_02MainAplicacion.ZTamañoMiniatura = 252
         e.Handled = True
     End Sub
 
 
     Private Sub MenuMiniaturasTamano05Cmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.ZTamañoMiniatura = 384
+        Uc_02MainAplicacion.ZTamañoMiniatura = 384
         e.Handled = True
     End Sub
     Private Sub MenuMiniaturasTamano06Cmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
-        Uc_00MainAplicacion.ZTamañoMiniatura = 512
+        Uc_02MainAplicacion.ZTamañoMiniatura = 512
         e.Handled = True
     End Sub
     ''' <summary>

@@ -251,7 +251,7 @@ Public Class ImagenCalculaMiniaturaCqs
             ' https://stackoverflow.com/questions/8670217/resource-file-folder-in-wpf-and-vb-net
             ' Path is from main solution (if relative, first dot means start in MyViewProject folder)
 
-            Dim uri = New Uri("pack://application:,,,/02_Modelo_Layer/02_06_Modelo/images459FH4LD.png", UriKind.Absolute)
+            Dim uri = New Uri("pack://application:,,,/Images/ImagenParaErrores.png", UriKind.Absolute)
 
 
             ' This form of pack URI loads a resource built into the application, so the path must

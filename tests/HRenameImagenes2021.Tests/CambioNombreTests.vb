@@ -65,7 +65,7 @@ Public Class CambioNombreTests
         Sta.Run(Sub()
                     Dim ventana As New MainWindowTres()
                     ventana.Show()
-                    Dim principal = ventana.Uc_00MainAplicacion
+                    Dim principal = ventana.Uc_02MainAplicacion
                     principal.coleccionObservable = Imagenes(ruta, 4)
                     principal.MyListBoxFotos.ItemsSource = principal.coleccionObservable
                     Dim fallo As Exception = Nothing

@@ -28,7 +28,7 @@ Public Class ComandosVentanaTests
                     File.Delete(Ini)
                     Dim ventana As New MainWindowTres()
                     ventana.Show()
-                    Dim vista = ventana.Uc_00MainAplicacion
+                    Dim vista = ventana.Uc_02MainAplicacion
                     For Each item In CuatroFotos()
                         vista.coleccionObservable.Add(item)
                     Next
@@ -152,7 +152,7 @@ Public Class ComandosVentanaTests
         Sta.Run(Sub()
                     Dim ventana As New MainWindowTres()
                     ventana.Show()
-                    Dim vista = ventana.Uc_00MainAplicacion
+                    Dim vista = ventana.Uc_02MainAplicacion
                     Pulsar(vista.ButtonExpandir)
                     ventana.BarraBotonesExpandirContraer.RaiseEvent(New RoutedEventArgs(MenuItem.ClickEvent))
                     Assert.Equal(Visibility.Collapsed, vista.GroupBoxConNumeros.Visibility)
@@ -166,7 +166,7 @@ Public Class ComandosVentanaTests
                     ventana.Close()
 
                     ventana = New MainWindowTres()
-                    vista = ventana.Uc_00MainAplicacion
+                    vista = ventana.Uc_02MainAplicacion
                     Assert.Equal(Visibility.Collapsed, vista.GroupBoxConNumeros.Visibility)
                     Assert.Equal(Visibility.Collapsed, vista.LineaBotonesTrabajos.Visibility)
                     Assert.Equal(OrdenarFotosPorE.TamañoImagen, vista.ComboBoxOrdenarPor1.ZValorEnumeracion)
