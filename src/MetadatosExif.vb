@@ -163,8 +163,7 @@ Public Class MetadatosExif
                 If o.GetType() Is GetType(ULong) Then
                     Dim u As ULong = CType(o, ULong)
                     Dim xer As New ValorExifURational(u)
-                    Dim v As Double = xer.ToDouble
-                    Return New ExifTag(282, "Exif.Image.XResolution", "Resolución horizontal (px) ", Convert.ToString(v))
+                    Return New ExifTag(282, "Exif.Image.XResolution", "Resolución horizontal (px) ", Convert.ToString(xer.ToDouble))
                 End If
             End If
             Return ExifTag.Empty
@@ -179,8 +178,7 @@ Public Class MetadatosExif
                 If o.GetType() Is GetType(ULong) Then
                     Dim u As ULong = CType(o, ULong)
                     Dim xer As New ValorExifURational(u)
-                    Dim v As Double = xer.ToDouble
-                    Return New ExifTag(283, "Exif.Image.YResolution", "Resolución vertical (px) ", Convert.ToString(v))
+                    Return New ExifTag(283, "Exif.Image.YResolution", "Resolución vertical (px) ", Convert.ToString(xer.ToDouble))
                 End If
             End If
             Return ExifTag.Empty
@@ -400,8 +398,7 @@ Public Class MetadatosExif
                     Dim evr As New ValorExifRational(lg)
                     ' APEX stores the time as 2^-Tv, so 2^Tv is the denominator of the displayed
                     ' fraction. Example: Tv 6.97 gives 2^6.97 ≈ 125.4, which rounds to "1/125".
-                    Dim vel As Double = Math.Round(2 ^ evr.ToDouble, 0)
-                    Return New ExifTag(37377, "Exif.Image.ShutterSpeedValue", "velocidad de obturación" & vbTab, "1/" & vel.ToString)
+                    Return New ExifTag(37377, "Exif.Image.ShutterSpeedValue", "velocidad de obturación" & vbTab, "1/" & Math.Round(2 ^ evr.ToDouble, 0).ToString)
                 End If
             End If
             Return ExifTag.Empty
@@ -419,8 +416,7 @@ Public Class MetadatosExif
                     Dim evur As New ValorExifURational(u)
                     ' APEX aperture: f-number = √2^Av. Example: Av 5 gives 2^2.5 = 5.657, which
                     ' rounds to "5.66". No "F/" prefix is added here.
-                    Dim vel As Double = Math.Round(Math.Sqrt(2) ^ evur.ToDouble, 2)
-                    Return New ExifTag(37378, "Exif.Image.ApertureValue", "The lens aperture. ", vel.ToString)
+                    Return New ExifTag(37378, "Exif.Image.ApertureValue", "The lens aperture. ", Math.Round(Math.Sqrt(2) ^ evur.ToDouble, 2).ToString)
                 End If
             End If
             Return ExifTag.Empty
@@ -436,8 +432,7 @@ Public Class MetadatosExif
                 If o.GetType() Is GetType(Long) Then
                     Dim lg As Long = CType(o, Long)
                     Dim evr As New ValorExifRational(lg)
-                    Dim vel As Double = Math.Round(evr.ToDouble, 4)
-                    Return New ExifTag(37379, "Exif.Image.BrightnessValue", "The value of brightness.", vel.ToString)
+                    Return New ExifTag(37379, "Exif.Image.BrightnessValue", "The value of brightness.", Math.Round(evr.ToDouble, 4).ToString)
                 End If
             End If
             Return ExifTag.Empty
@@ -454,8 +449,7 @@ Public Class MetadatosExif
                     Dim lg As Long = CType(o, Long)
                     Dim evr As New ValorExifRational(lg)
                     ' Example: a ratio of -0.6667 rounds to -0.67 and is shown as "-0.67 eV".
-                    Dim vel As Double = Math.Round(evr.ToDouble, 2)
-                    Return New ExifTag(37380, "Exif.Image.ExposureBiasValue", "Compensación de exposición.", vel.ToString & " eV")
+                    Return New ExifTag(37380, "Exif.Image.ExposureBiasValue", "Compensación de exposición.", Math.Round(evr.ToDouble, 2).ToString & " eV")
                 End If
             End If
             Return ExifTag.Empty
@@ -473,8 +467,7 @@ Public Class MetadatosExif
                     Dim evur As New ValorExifURational(u)
                     ' Same √2^Av formula as ApertureValue. Example: Av 3 gives 2^1.5 = 2.83, shown
                     ' as "F/2.83".
-                    Dim vel As Double = Math.Round(Math.Sqrt(2) ^ evur.ToDouble, 2)
-                    Return New ExifTag(37381, "Exif.Image.MaxApertureValue", "Apertura máxima de la lente.", "F/" & vel.ToString)
+                    Return New ExifTag(37381, "Exif.Image.MaxApertureValue", "Apertura máxima de la lente.", "F/" & Math.Round(Math.Sqrt(2) ^ evur.ToDouble, 2).ToString)
                 End If
             End If
             Return ExifTag.Empty
@@ -491,8 +484,7 @@ Public Class MetadatosExif
                     Dim lg As Long = CType(o, Long)
                     Dim evr As New ValorExifRational(lg)
                     ' The value is not rounded, so the text carries the full Double precision.
-                    Dim vel As Double = evr.ToDouble()
-                    Return New ExifTag(37382, "Exif.Image.SubjectDistance", "Distancia de toma.", vel.ToString)
+                    Return New ExifTag(37382, "Exif.Image.SubjectDistance", "Distancia de toma.", evr.ToDouble().ToString)
                 End If
             End If
             Return ExifTag.Empty
@@ -509,9 +501,9 @@ Public Class MetadatosExif
             If o IsNot Nothing Then
                 'Ver: /app1/ifd/exif/subifd:{uint=37383}
                 'Ver:  MeteringMode
-                Dim metering_ As UShort? = CType(o, UShort?)
-                If Not metering_ Is Nothing Then
-                    Select Case metering_.Value
+                Dim u As UShort? = CType(o, UShort?)
+                If Not u Is Nothing Then
+                    Select Case u.Value
                         Case 0
                             metering = "Desconocido"
                         Case 1
@@ -550,9 +542,9 @@ Public Class MetadatosExif
             If o IsNot Nothing Then
                 'Ver: /app1/ifd/exif/subifd:{uint=37384}
                 'Ver:  LightSource
-                Dim fuente_ As UShort? = CType(o, UShort?)
-                If Not fuente_ Is Nothing Then
-                    Select Case fuente_.Value
+                Dim u As UShort? = CType(o, UShort?)
+                If Not u Is Nothing Then
+                    Select Case u.Value
                         Case 0
                             fuente = "Desconocido"
                         Case 1
@@ -620,9 +612,9 @@ Public Class MetadatosExif
             If o IsNot Nothing Then
                 'Ver: /app1/ifd/exif/subifd:{uint=37385}
                 'Ver:  Flash
-                Dim flash__ As UShort? = CType(o, UShort?)
-                If Not flash__ Is Nothing Then
-                    Select Case flash__.Value
+                Dim u As UShort? = CType(o, UShort?)
+                If Not u Is Nothing Then
+                    Select Case u.Value
                         Case 0
                             flash_ = "Sin Flash"
                         Case 1
@@ -703,8 +695,7 @@ Public Class MetadatosExif
                     Dim evur As New ValorExifURational(u)
                     ' The value is not rounded. Example: 4700/1000 gives "4.7 mm", and 35/1 gives
                     ' "35 mm".
-                    Dim foc As Double = CDbl(evur.Numerador / evur.Denominador)
-                    Return New ExifTag(37386, "Exif.Image.FocalLength", "Distancia focal en mm.", foc.ToString & " mm")
+                    Return New ExifTag(37386, "Exif.Image.FocalLength", "Distancia focal en mm.", (evur.Numerador / evur.Denominador).ToString & " mm")
                 End If
             End If
             Return ExifTag.Empty
@@ -721,9 +712,9 @@ Public Class MetadatosExif
             If o IsNot Nothing Then
                 'Ver: /app1/ifd/exif/subifd:{uint=40961}
                 'Ver:  ColorSpace
-                Dim esp_ As UShort? = CType(o, UShort?)
-                If Not esp_ Is Nothing Then
-                    Select Case esp_.Value
+                Dim u As UShort? = CType(o, UShort?)
+                If Not u Is Nothing Then
+                    Select Case u.Value
                         Case 1
                             esp = "sRGB"
                         Case 2
@@ -875,13 +866,13 @@ Public Class MetadatosExif
                     ' An empty blob throws IndexOutOfRangeException on byt(0) instead of returning
                     ' Empty.
                     Dim byt As Byte() = (CType(o, BitmapMetadataBlob)).GetBlobValue
-                    Dim test As Integer? = CInt(byt(0))
-                    If test Is Nothing Then
+                    Dim codigo As Integer? = CInt(byt(0))
+                    If codigo Is Nothing Then
                         tipoArchivo = "Desconocido(1)"
                     Else
                         ' The numbered suffixes tell the cases apart: (2) is a readable but
                         ' unlisted code, and (3) is a value that is not a blob.
-                        Select Case test
+                        Select Case codigo
                             Case 1
                                 tipoArchivo = "Escáner de película "
                             Case 2
@@ -929,7 +920,7 @@ Public Class MetadatosExif
 
     Public ReadOnly Property ExposureMode() As ExifTag
         Get
-            Dim render As String = String.Empty
+            Dim modoExposicion As String = String.Empty
             Dim o As Object = QueryMetadata("/app1/ifd/exif/subifd:{uint=41986}")
             If o IsNot Nothing Then
                 'Ver: /app1/ifd/exif/subifd:{uint=41986}
@@ -938,18 +929,18 @@ Public Class MetadatosExif
                 If Not u Is Nothing Then
                     Select Case u.Value
                         Case 0
-                            render = "Auto"
+                            modoExposicion = "Auto"
                         Case 1
-                            render = "Manual"
+                            modoExposicion = "Manual"
                         Case 2
-                            render = " Alto rango dinámico"
+                            modoExposicion = " Alto rango dinámico"
                         Case Else
-                            render = "Desconocido"
+                            modoExposicion = "Desconocido"
                     End Select
                 Else
-                    render = "Unknown"
+                    modoExposicion = "Unknown"
                 End If
-                Return New ExifTag(41986, "Exif.Photo.ExposureMode", "Modo de exposición", render)
+                Return New ExifTag(41986, "Exif.Photo.ExposureMode", "Modo de exposición", modoExposicion)
             End If
             Return ExifTag.Empty
         End Get
@@ -957,7 +948,7 @@ Public Class MetadatosExif
 
     Public ReadOnly Property WhiteBalance() As ExifTag
         Get
-            Dim render As String = String.Empty
+            Dim balanceBlancos As String = String.Empty
             Dim o As Object = QueryMetadata("/app1/ifd/exif/subifd:{uint=41987}")
             If o IsNot Nothing Then
                 'Ver: /app1/ifd/exif/subifd:{uint=41987}
@@ -966,16 +957,16 @@ Public Class MetadatosExif
                 If Not u Is Nothing Then
                     Select Case u.Value
                         Case 0
-                            render = "Auto"
+                            balanceBlancos = "Auto"
                         Case 1
-                            render = "Manual"
+                            balanceBlancos = "Manual"
                         Case Else
-                            render = "Desconocido"
+                            balanceBlancos = "Desconocido"
                     End Select
                 Else
-                    render = "Unknown"
+                    balanceBlancos = "Unknown"
                 End If
-                Return New ExifTag(41987, "Exif.Photo.WhiteBalance", "Balance de blancos", render)
+                Return New ExifTag(41987, "Exif.Photo.WhiteBalance", "Balance de blancos", balanceBlancos)
             End If
             Return ExifTag.Empty
         End Get
@@ -989,8 +980,7 @@ Public Class MetadatosExif
             If o IsNot Nothing AndAlso o.GetType() Is GetType(ULong) Then
                 Dim u As ULong = CType(o, ULong)
                 Dim evur As New ValorExifURational(u)
-                Dim a As Double = evur.ToDouble
-                Return New ExifTag(41988, "Exif.Photo.DigitalZoomRatio", "Relación de zoom digital", a.ToString)
+                Return New ExifTag(41988, "Exif.Photo.DigitalZoomRatio", "Relación de zoom digital", evur.ToDouble.ToString)
             End If
             Return ExifTag.Empty
         End Get
@@ -1065,10 +1055,10 @@ Public Class MetadatosExif
     ''' </summary>
     Public ReadOnly Property Contrast() As ExifTag
         Get
-            Dim ctrl_ctlr As String = "(Sin valor)"
+            Dim contraste As String = "(Sin valor)"
             ' The tag is built before the query so that the fallback text holds whenever the query
             ' finds nothing. Only Value is replaced when a code is present.
-            Dim xTag As New ExifTag(41992, "Exif.Photo.Contrast", "Contraste", ctrl_ctlr)
+            Dim xTag As New ExifTag(41992, "Exif.Photo.Contrast", "Contraste", contraste)
             Dim o As Object = QueryMetadata("/app1/ifd/exif/subifd:{uint=41992}")
             If o IsNot Nothing Then
                 'Ver: /app1/ifd/exif/subifd:{uint=41992}
@@ -1077,18 +1067,18 @@ Public Class MetadatosExif
                 If Not u Is Nothing Then
                     Select Case u.Value
                         Case 0
-                            ctrl_ctlr = "Normal"
+                            contraste = "Normal"
                         Case 1
-                            ctrl_ctlr = "Bajo"
+                            contraste = "Bajo"
                         Case 2
-                            ctrl_ctlr = "Alto"
+                            contraste = "Alto"
                         Case Else
-                            ctrl_ctlr = "Desconocido"
+                            contraste = "Desconocido"
                     End Select
                 Else
-                    ctrl_ctlr = "Unknown"
+                    contraste = "Unknown"
                 End If
-                xTag.Value = ctrl_ctlr
+                xTag.Value = contraste
             End If
 
             Return xTag
@@ -1097,7 +1087,7 @@ Public Class MetadatosExif
 
     Public ReadOnly Property Saturation() As ExifTag
         Get
-            Dim ctrl_ctlr As String = String.Empty
+            Dim saturacion As String = String.Empty
             Dim o As Object = QueryMetadata("/app1/ifd/exif/subifd:{uint=41993}")
             If o IsNot Nothing Then
                 'Ver: /app1/ifd/exif/subifd:{uint=41993}
@@ -1106,18 +1096,18 @@ Public Class MetadatosExif
                 If Not u Is Nothing Then
                     Select Case u.Value
                         Case 0
-                            ctrl_ctlr = "Normal"
+                            saturacion = "Normal"
                         Case 1
-                            ctrl_ctlr = "Bajo"
+                            saturacion = "Bajo"
                         Case 2
-                            ctrl_ctlr = "Alto"
+                            saturacion = "Alto"
                         Case Else
-                            ctrl_ctlr = "Desconocido"
+                            saturacion = "Desconocido"
                     End Select
                 Else
-                    ctrl_ctlr = "Unknown"
+                    saturacion = "Unknown"
                 End If
-                Return New ExifTag(41993, "Exif.Photo.Saturation", "Saturación", ctrl_ctlr)
+                Return New ExifTag(41993, "Exif.Photo.Saturation", "Saturación", saturacion)
             End If
             Return ExifTag.Empty
         End Get
@@ -1128,7 +1118,7 @@ Public Class MetadatosExif
     ''' </summary>
     Public ReadOnly Property Sharpness() As ExifTag
         Get
-            Dim ctrl_ctlr As String = String.Empty
+            Dim nitidez As String = String.Empty
             Dim o As Object = QueryMetadata("/app1/ifd/exif/subifd:{uint=41994}")
             If o IsNot Nothing Then
                 'Ver: /app1/ifd/exif/subifd:{uint=41994}
@@ -1137,18 +1127,18 @@ Public Class MetadatosExif
                 If Not u Is Nothing Then
                     Select Case u.Value
                         Case 0
-                            ctrl_ctlr = "Normal"
+                            nitidez = "Normal"
                         Case 1
-                            ctrl_ctlr = "Suave"
+                            nitidez = "Suave"
                         Case 2
-                            ctrl_ctlr = "Duro"
+                            nitidez = "Duro"
                         Case Else
-                            ctrl_ctlr = "Desconocido"
+                            nitidez = "Desconocido"
                     End Select
                 Else
-                    ctrl_ctlr = "Unknown"
+                    nitidez = "Unknown"
                 End If
-                Return New ExifTag(41994, "Exif.Photo.Sharpness", "Nitidez", ctrl_ctlr)
+                Return New ExifTag(41994, "Exif.Photo.Sharpness", "Nitidez", nitidez)
             End If
             Return ExifTag.Empty
         End Get
@@ -1159,7 +1149,7 @@ Public Class MetadatosExif
     ''' </summary>
     Public ReadOnly Property SubjectDistanceRange() As ExifTag
         Get
-            Dim dist_dis As String = String.Empty
+            Dim rangoDistancia As String = String.Empty
             Dim o As Object = QueryMetadata("/app1/ifd/exif/subifd:{uint=41996}")
             If o IsNot Nothing Then
                 'Ver: /app1/ifd/exif/subifd:{uint=41996}
@@ -1168,20 +1158,20 @@ Public Class MetadatosExif
                 If Not u Is Nothing Then
                     Select Case u.Value
                         Case 0
-                            dist_dis = "Desconocido"
+                            rangoDistancia = "Desconocido"
                         Case 1
-                            dist_dis = "Macro"
+                            rangoDistancia = "Macro"
                         Case 2
-                            dist_dis = "Cerrar"
+                            rangoDistancia = "Cerrar"
                         Case 3
-                            dist_dis = "Distante"
+                            rangoDistancia = "Distante"
                         Case Else
-                            dist_dis = "Desconocido"
+                            rangoDistancia = "Desconocido"
                     End Select
                 Else
-                    dist_dis = "Unknown"
+                    rangoDistancia = "Unknown"
                 End If
-                Return New ExifTag(41996, "Exif.Photo.SubjectDistanceRange", "Rango de distancia al objeto", dist_dis)
+                Return New ExifTag(41996, "Exif.Photo.SubjectDistanceRange", "Rango de distancia al objeto", rangoDistancia)
             End If
             Return ExifTag.Empty
         End Get

@@ -27,8 +27,7 @@ Public Class MetadatosExifToInforme
     ''' NullReferenceException.
     ''' </summary>
     Public Shared Function CreateNew() As MetadatosExifToInforme
-        Dim retVal As MetadatosExifToInforme = New MetadatosExifToInforme()
-        Return retVal
+        Return New MetadatosExifToInforme()
     End Function
 
     ''' <summary>
@@ -40,10 +39,8 @@ Public Class MetadatosExifToInforme
 
         ' Same result as the public constructor. The argument is stored as given, including
         ' Nothing.
-        Dim retVal As MetadatosExifToInforme = New MetadatosExifToInforme() With {
+        Return New MetadatosExifToInforme() With {
             .MetadatosExif = paramMetadatosExif}
-
-        Return retVal
     End Function
 
     Public Sub New(ByVal paramMetadatosExif As MetadatosExif)

@@ -18,12 +18,12 @@ Public Class WindowPruebasExifToInforme
     ''' </summary>
     Private Sub Button_Click(sender As Object, e As RoutedEventArgs)
 
-        Dim abcd = NombreDeFichero2020.CreateNew
+        Dim nombreFichero = NombreDeFichero2020.CreateNew
 
         'String inicial
-        abcd.NombreCompletoFicheroString = "E:\Borrar\2021-07-14-Ainsa_BORRABLE\2021-07-13_IbonDePlan\2021-07-13_114_IbonDePlan.jpg"
+        nombreFichero.NombreCompletoFicheroString = "E:\Borrar\2021-07-14-Ainsa_BORRABLE\2021-07-13_IbonDePlan\2021-07-13_114_IbonDePlan.jpg"
 
-        Dim mex = New MetadatosExif(abcd.NombreFicheroFileInfo)
+        Dim mex = New MetadatosExif(nombreFichero.NombreFicheroFileInfo)
 
         Dim met = New MetadatosExifToInforme(mex)
 

@@ -90,21 +90,21 @@ Public Class ImagenCalculaMiniaturaCqs
         Return New ImagenCalculaMiniaturaCqs
     End Function   ' CreateNew() As ImagenCalculaMiniaturaCqs - SHARED
 
-    Public Shared Function Create(paramNombreFicheroFileInfo As Dll_Wpf_UC_Libreria_2020.Util.NomFic.NombreDeFichero2020) As ImagenCalculaMiniaturaCqs
-        Return New ImagenCalculaMiniaturaCqs(paramNombreFicheroFileInfo)
+    Public Shared Function Create(paramNombreFichero As Dll_Wpf_UC_Libreria_2020.Util.NomFic.NombreDeFichero2020) As ImagenCalculaMiniaturaCqs
+        Return New ImagenCalculaMiniaturaCqs(paramNombreFichero)
     End Function   ' Create() As ImagenCalculaMiniaturaCqs - SHARED
 
-    Public Sub New(paramNombreFicheroFileInfo As Dll_Wpf_UC_Libreria_2020.Util.NomFic.NombreDeFichero2020)
+    Public Sub New(paramNombreFichero As Dll_Wpf_UC_Libreria_2020.Util.NomFic.NombreDeFichero2020)
         ' Runs the parameterless constructor first, so the error image and defaults exist before
         ' the file name is replaced.
         Me.New
-        Me.NombreFichero = paramNombreFicheroFileInfo
+        Me.NombreFichero = paramNombreFichero
 
     End Sub
 
-    Public Sub New(paramNombreFicheroFileInfo As Dll_Wpf_UC_Libreria_2020.Util.NomFic.NombreDeFichero2020, paramTamañoImagen As Int32)
+    Public Sub New(paramNombreFichero As Dll_Wpf_UC_Libreria_2020.Util.NomFic.NombreDeFichero2020, paramTamañoImagen As Int32)
         Me.New
-        Me.NombreFichero = paramNombreFicheroFileInfo
+        Me.NombreFichero = paramNombreFichero
         ' Goes through the property so the 84-pixel minimum applies.
         Me.TamañoImagen = paramTamañoImagen
 
@@ -117,7 +117,7 @@ Public Class ImagenCalculaMiniaturaCqs
     ''' name, description. Example: (False, "a.jpg", "Exception", "msg") gives "Thumbnail  False |
     ''' Exception | a.jpg | msg  ".
     ''' </summary>
-    Private Shadows Function ComponerMensajeParaErrorContent(paramIsValid As Boolean, paramNombreImagen As String, paramNombreDelError As String, paramDescripcionDelProblema As String) As String
+    Private Function ComponerMensajeParaErrorContent(paramIsValid As Boolean, paramNombreImagen As String, paramNombreDelError As String, paramDescripcionDelProblema As String) As String
 
         Using LogPaLuego = New System.IO.StringWriter
             LogPaLuego.Write("{0,-10} {1,-5} |", "Thumbnail", Convert.ToString(paramIsValid))
@@ -184,7 +184,7 @@ Public Class ImagenCalculaMiniaturaCqs
     ''' exception here; check CanExecute first.
     ''' </summary>
     Public Sub ExecuteTrabajo() Implements Dll_Wpf_UC_Libreria_2020.Util.Interfaces.ICommandSencilla.ExecuteTrabajo
-        Dim objRetval = GenerarImagen()
+        GenerarImagen()
 
     End Sub   ' ExecuteTrabajo()
 
@@ -196,9 +196,9 @@ Public Class ImagenCalculaMiniaturaCqs
     ''' </summary>
     Private Function GenerarImagen() As BitmapImage
 
-        Dim objValidationResult As Boolean = True
-        Dim objValidationContent = ComponerMensajeParaErrorContent(objValidationResult, Me.NombreFichero.Name, Nothing, "Miniatura generada")
-        Me._ResultadoValidacion = New ValidationResult(objValidationResult, objValidationContent)
+        Dim isValid As Boolean = True
+        Dim objValidationContent = ComponerMensajeParaErrorContent(isValid, Me.NombreFichero.Name, Nothing, "Miniatura generada")
+        Me._ResultadoValidacion = New ValidationResult(isValid, objValidationContent)
 
 
         Try
@@ -220,9 +220,9 @@ Public Class ImagenCalculaMiniaturaCqs
             Return objBitmapImage
 
         Catch ex As Exception
-            objValidationResult = False
-            objValidationContent = ComponerMensajeParaErrorContent(objValidationResult, Me.NombreFichero.Name, "Exception", ex.Message)
-            Me._ResultadoValidacion = New ValidationResult(objValidationResult, objValidationContent)
+            isValid = False
+            objValidationContent = ComponerMensajeParaErrorContent(isValid, Me.NombreFichero.Name, "Exception", ex.Message)
+            Me._ResultadoValidacion = New ValidationResult(isValid, objValidationContent)
 
             Return Nothing
         End Try
@@ -235,9 +235,9 @@ Public Class ImagenCalculaMiniaturaCqs
     ''' </summary>
     Private Function GenerarImagenParaErrores() As BitmapImage
 
-        Dim objValidationResult As Boolean = True
-        Dim objValidationContent = ComponerMensajeParaErrorContent(objValidationResult, "GenerarImagenParaErrores", Nothing, "Imagen para errores, generada")
-        Me._ResultadoValidacion = New ValidationResult(objValidationResult, objValidationContent)
+        Dim isValid As Boolean = True
+        Dim objValidationContent = ComponerMensajeParaErrorContent(isValid, "GenerarImagenParaErrores", Nothing, "Imagen para errores, generada")
+        Me._ResultadoValidacion = New ValidationResult(isValid, objValidationContent)
 
 
         Try
@@ -251,12 +251,10 @@ Public Class ImagenCalculaMiniaturaCqs
             ' https://stackoverflow.com/questions/8670217/resource-file-folder-in-wpf-and-vb-net
             ' Path is from main solution (if relative, first dot means start in MyViewProject folder)
 
-            Dim uri = New Uri("pack://application:,,,/Images/ImagenParaErrores.png", UriKind.Absolute)
-
 
             ' This form of pack URI loads a resource built into the application, so the path must
             ' match the file's place in the project.
-            objBitmapImage.UriSource = uri
+            objBitmapImage.UriSource = New Uri("pack://application:,,,/Images/ImagenParaErrores.png", UriKind.Absolute)
             objBitmapImage.EndInit()
             ' Frozen like the decoded thumbnail, so it can be shown from another thread.
             objBitmapImage.Freeze()
@@ -264,10 +262,10 @@ Public Class ImagenCalculaMiniaturaCqs
             Return objBitmapImage
 
         Catch ex As Exception
-            objValidationResult = False
-            objValidationContent = ComponerMensajeParaErrorContent(objValidationResult, "GenerarImagenParaErrores", "Exception", ex.Message)
+            isValid = False
+            objValidationContent = ComponerMensajeParaErrorContent(isValid, "GenerarImagenParaErrores", "Exception", ex.Message)
             System.Diagnostics.Debug.WriteLine(" ERROR  [{0}] - {1}", System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name, objValidationContent)
-            Me._ResultadoValidacion = New ValidationResult(objValidationResult, objValidationContent)
+            Me._ResultadoValidacion = New ValidationResult(isValid, objValidationContent)
 
             Return Nothing
         End Try

@@ -349,10 +349,7 @@ Public Class ImagenCalculoDeSusMetadatosCqs
         '
         '---- Componer Fecha en formato ISO8601
         Dim isOCalculo As New Iso8601FechasMasHorasCompleta
-        Dim resultadoCalculoFechaIso As String
-        resultadoCalculoFechaIso = isOCalculo.FechaCompletaLocalFormatoExtendido(unaFechaTomaImagen)
-
-        Return resultadoCalculoFechaIso
+        Return isOCalculo.FechaCompletaLocalFormatoExtendido(unaFechaTomaImagen)
     End Function
 
 #End Region
