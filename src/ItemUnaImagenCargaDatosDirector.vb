@@ -166,8 +166,7 @@ Public Class ItemUnaImagenCargaDatosDirector
         ' A new list on every run, so a second run does not add the images again.
         ListaImagenesFinalOfItemUnaImagen = New List(Of ItemUnaImagen)
         For Each unFichero As FileInfo In colImagenesCqs.ListaFicherosImagenesFinalFI
-            Dim unaImagenUNO As New ItemUnaImagen(unFichero)
-            ListaImagenesFinalOfItemUnaImagen.Add(unaImagenUNO)
+            ListaImagenesFinalOfItemUnaImagen.Add(New ItemUnaImagen(unFichero))
         Next
 
         '

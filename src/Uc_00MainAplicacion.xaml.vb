@@ -45,15 +45,15 @@ Public Class Uc_00MainAplicacion
             ' The ini file is named after the running module without its extension, so a module
             ' App.exe gives App. The section is the declaring type name, so reading and writing
             ' use the same file and section. Keys here must match those in GuardarDatosEnIni.
-            Dim NombreFileConExt As String = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod.Module.Name)
-            Dim NombreMetodo As String = System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name
+            Dim NombreFichero As String = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod.Module.Name)
+            Dim NombreSeccion As String = System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name
             Me.ControlBusquedaFicheros.LeerDatosDeIni() 'Leer configuracion del control
-            Using ini = New Dll_Wpf_UC_Libreria_2020.Util.Ini.IniFile(NombreFileConExt)
+            Using ini = New Dll_Wpf_UC_Libreria_2020.Util.Ini.IniFile(NombreFichero)
                 ' The default of 200 matches the slider's XAML value. A stored value outside 100
                 ' to 640 is coerced into that range by the slider.
-                sliderTamañoDiapositiva.Value = ini.GetDouble(NombreMetodo, "SliderTamañoDiapositiva", 200)
-                Me.ComboBoxOrdenarPor1.ZTextoSelectedItem = ini.GetString(NombreMetodo, "ComboBoxOrdenarPor", "None")
-                Me.ComboBoxOrdenacionAscendente1.ZTextoSelectedItem = ini.GetString(NombreMetodo, "ComboBoxOrdenacionAscendente", "None")
+                sliderTamañoDiapositiva.Value = ini.GetDouble(NombreSeccion, "SliderTamañoDiapositiva", 200)
+                Me.ComboBoxOrdenarPor1.ZTextoSelectedItem = ini.GetString(NombreSeccion, "ComboBoxOrdenarPor", "None")
+                Me.ComboBoxOrdenacionAscendente1.ZTextoSelectedItem = ini.GetString(NombreSeccion, "ComboBoxOrdenacionAscendente", "None")
             End Using
         Catch ex As Exception
             ' The message is wrapped with the stage name and the original exception is kept as
@@ -72,15 +72,15 @@ Public Class Uc_00MainAplicacion
 
     Public Sub GuardarDatosEnIni()
         Try
-            Dim NombreFileConExt As String = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod.Module.Name)
-            Dim NombreMetodo As String = System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name
+            Dim NombreFichero As String = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod.Module.Name)
+            Dim NombreSeccion As String = System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name
             ' The search control saves its own settings first. If that throws, none of the values
             ' below are written.
             Me.ControlBusquedaFicheros.GuardarDatosEnIni() 'Guardamos configuración del control
-            Using ini = New Dll_Wpf_UC_Libreria_2020.Util.Ini.IniFile(NombreFileConExt)
-                ini.WriteValue(NombreMetodo, "SliderTamañoDiapositiva", sliderTamañoDiapositiva.Value)
-                ini.WriteValue(NombreMetodo, "ComboBoxOrdenarPor", Me.ComboBoxOrdenarPor1.ZTextoSelectedItem)
-                ini.WriteValue(NombreMetodo, "ComboBoxOrdenacionAscendente", Me.ComboBoxOrdenacionAscendente1.ZTextoSelectedItem)
+            Using ini = New Dll_Wpf_UC_Libreria_2020.Util.Ini.IniFile(NombreFichero)
+                ini.WriteValue(NombreSeccion, "SliderTamañoDiapositiva", sliderTamañoDiapositiva.Value)
+                ini.WriteValue(NombreSeccion, "ComboBoxOrdenarPor", Me.ComboBoxOrdenarPor1.ZTextoSelectedItem)
+                ini.WriteValue(NombreSeccion, "ComboBoxOrdenacionAscendente", Me.ComboBoxOrdenacionAscendente1.ZTextoSelectedItem)
                 ini.Flush()
             End Using
         Catch ex As Exception
@@ -335,8 +335,7 @@ Public Class Uc_00MainAplicacion
     End Sub
 
     Private Sub ButtonCambioDeNombreCmd_CanExecute(sender As Object, e As CanExecuteRoutedEventArgs) 'CanExecute="ButtonCambioDeNombreCmd_CanExecute"
-        Dim numerofichereros As Integer = Me.coleccionObservable.CountTodosLosFicherosSeleccionados
-        If numerofichereros = 0 Then
+        If Me.coleccionObservable.CountTodosLosFicherosSeleccionados = 0 Then
             e.CanExecute = False
         Else
             e.CanExecute = True
@@ -373,8 +372,6 @@ Public Class Uc_00MainAplicacion
     ''' either one re-sorts by the pair.
     ''' </summary>
     Private Sub ComboBoxOrdenarPor1_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles ComboBoxOrdenarPor1.SelectionChanged, ComboBoxOrdenacionAscendente1.SelectionChanged
-        Dim CB_Ordenacion As ComboBox = CType(sender, ComboBox)
-        Dim e_Texto As String = CType(CB_Ordenacion.SelectedItem, String)
 
         Dim OrdenarPor As H_RenameImagenes2021.LayerModelo.OrdenarFotosPorE = Me.ComboBoxOrdenarPor1.ZValorEnumeracion
         Dim SortingOrder As H_RenameImagenes2021.LayerModelo.SortOrderE = Me.ComboBoxOrdenacionAscendente1.ZValorEnumeracion
@@ -417,7 +414,6 @@ Public Class Uc_00MainAplicacion
 
     Private Async Sub AccionProcesoCargaImagenesMiniaturaTask()
         Try
-            Dim TaskResult As List(Of H_RenameImagenes2021.LayerModelo.ItemUnaImagen)
             ' A load still running from an earlier search is cancelled first. Each load gets a new
             ' token source, so a cancellation from an earlier run does not carry over to this one.
             If Me.ObjCargador.IsBusy Then Me.SourceCancellationToken.Cancel()
@@ -432,7 +428,7 @@ Public Class Uc_00MainAplicacion
             Dim cargador As LayerModelo.ItemUnaImagenCargaDatosDirectorTask = Me.ObjCargador, fuente As CancellationTokenSource = Me.SourceCancellationToken
             ' ExecuteTrabajo runs on a thread pool thread. The code after the Await resumes on the
             ' UI thread, and the Clear and Add calls on the bound collection need that.
-            TaskResult = Await Task.Run(Function() As List(Of LayerModelo.ItemUnaImagen)
+            Await Task.Run(Function() As List(Of LayerModelo.ItemUnaImagen)
                                             cargador.ExecuteTrabajo()
                                             Return cargador.ListaItemUnaImagenFinal
                                         End Function)

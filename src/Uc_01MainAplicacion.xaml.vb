@@ -125,8 +125,8 @@ Class Uc_01MainAplicacion
 
         ' Opens the item selected in the list, not necessarily the one under the mouse. Nothing
         ' happens when no item is selected.
-        Using sw As New LanzarLinkProcessStartCqs(MyItemUnaImagen.NombreFicheroORIGINAL.FullName)
-            sw.Execute()
+        Using lanzador As New LanzarLinkProcessStartCqs(MyItemUnaImagen.NombreFicheroORIGINAL.FullName)
+            lanzador.Execute()
         End Using
 
     End Sub
@@ -259,16 +259,14 @@ Class Uc_01MainAplicacion
 
             ' The loader runs on a thread-pool thread to keep the UI responsive. Code after the
             ' Await continues on the UI thread, so it can touch controls and the collection.
-            Dim ListaImagenes As List(Of ItemUnaImagen) = Await Task.Run(Function()
+            Await Task.Run(Function()
                                                                               cargador.ExecuteTrabajo()
                                                                               Return cargador.ListaItemUnaImagenFinal
                                                                           End Function)
 
             ' The outcome is read from the loader's own TaskStatus property, not from the awaited
             ' task.
-            Dim EstadoTask As TaskStatus = cargador.TaskStatus
-
-            Select Case EstadoTask
+            Select Case cargador.TaskStatus
 
                 Case TaskStatus.RanToCompletion
 
@@ -689,10 +687,6 @@ Class Uc_01MainAplicacion
     ''' using both.
     ''' </summary>
     Private Sub ComboBoxOrdenarPor1_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles ComboBoxOrdenarPor1.SelectionChanged, ComboBoxOrdenacionAscendente1.SelectionChanged
-
-        Dim cb As ComboBox = CType(sender, ComboBox)
-
-        Dim seleccion As String = CType(cb.SelectedItem, String)
 
         Dim OrdenarFotosPor As OrdenarFotosPorE = ComboBoxOrdenarPor1.ZValorEnumeracion
         Dim SortOrder As SortOrderE = ComboBoxOrdenacionAscendente1.ZValorEnumeracion

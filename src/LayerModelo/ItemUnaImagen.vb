@@ -120,8 +120,7 @@ Public Class ItemUnaImagen
             If Me.ObjetoContenidoNombreFicheroORIGINAL.NombreFicheroFileInfo.CreationTimeUtc = DateTime.FromFileTimeUtc(0) Then
                 Return Nothing
             End If
-            Dim objIso8601FechasMasHorasCompleta As New Dll_Wpf_UC_Libreria_2020.Util.Fechas.Iso8601FechasMasHorasCompleta
-            Return objIso8601FechasMasHorasCompleta.FechaCompletaLocalFormatoExtendido(Me.ObjetoContenidoNombreFicheroORIGINAL.NombreFicheroFileInfo.CreationTimeUtc)
+            Return New Dll_Wpf_UC_Libreria_2020.Util.Fechas.Iso8601FechasMasHorasCompleta().FechaCompletaLocalFormatoExtendido(Me.ObjetoContenidoNombreFicheroORIGINAL.NombreFicheroFileInfo.CreationTimeUtc)
 
         End Get
     End Property

@@ -491,10 +491,10 @@ Namespace LayerModelo
           If ex Is Nothing Then
             sw.WriteLine("Problema, el valor de la excepción recibida es Null")
           Else
-            If ex.[GetType] Is Nothing Then
+            If ex.GetType Is Nothing Then
               sw.WriteLine("Problema, el valor de la excepción [ex.GetType] recibida es Null")
             Else
-              sw.WriteLine("GetType: [{0}]", ex.[GetType]().ToString())
+              sw.WriteLine("GetType: [{0}]", ex.GetType().ToString())
             End If
             sw.WriteLine("Message: [{0}]", ex.Message)
           End If
@@ -542,7 +542,7 @@ Namespace LayerModelo
     ''' run's images.
     ''' </summary>
     Public Function ToInforme() As String
-      Dim sErr As String
+      Dim sInforme As String
       Using sw = New StringWriter(CultureInfo.CurrentCulture)
         sw.WriteLine("----")
         sw.WriteLine("{0,-50}: [{1}]", " Clase", System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name)
@@ -571,10 +571,10 @@ Namespace LayerModelo
 
         sw.Flush()
 
-        sErr = sw.ToString()
+        sInforme = sw.ToString()
       End Using
 
-      Return sErr
+      Return sInforme
 
     End Function
 

@@ -11,7 +11,7 @@ Public Enum OrdenarFotosPorE
     SoloElNombre = 1
     Extension = 2
     NombreCompleto = 4
-    [FechaCreacionFichero] = 8
+    FechaCreacionFichero = 8
     ExifDistanciaFocal = 16
     ExifEquipoFabricante = 32
     ExifEquipoModelo = 64

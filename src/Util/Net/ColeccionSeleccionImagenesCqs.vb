@@ -103,7 +103,6 @@ Public Class ColeccionSeleccionImagenesCqs
             ' Cleared on each run so a repeat run does not duplicate entries.
             ListaFicherosImagenesFinalFI.Clear()
             Using vldAsunto As New MimeTypeEsImagenValidationRule
-                Dim ContadorPas As Integer = 0
                 Dim rsValidacion As ValidationResult = ValidationResult.ValidResult
                 For Each ficInfoUno In ListaFicherosInicialFI
                     ' Counts every file checked. SonUnaImagen plus ExtensionNoValida equal it for
