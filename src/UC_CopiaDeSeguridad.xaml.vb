@@ -13,7 +13,7 @@ Public Class UC_CopiaDeSeguridad
 
     End Sub
 
-    Private Sub UC_CopiarCambiar_Initialized(sender As Object, e As EventArgs) Handles Me.Initialized
+    Private Sub UC_CopiaDeSeguridad_Initialized(sender As Object, e As EventArgs) Handles Me.Initialized
         ' Restores the saved INI state as soon as the control is initialized. A read failure is
         ' rethrown from here, so it surfaces while the control is being created.
         Me.CaretakerRestaurarMemento()
@@ -55,20 +55,20 @@ Public Class UC_CopiaDeSeguridad
     Public Shared ReadOnly ZDirectorioDondeSeHaceLaCopiaProperty As DependencyProperty = DependencyProperty.Register("ZDirectorioDondeSeHaceLaCopia",
                                                                                                                      GetType(String),
                                                                                                                      GetType(UC_CopiaDeSeguridad),
-                                                                                                                     New PropertyMetadata(CType(String.Empty, String), AddressOf OnZDirectorioDondeSeHaceLaCopiaPropertyChanged))
+                                                                                                                     New PropertyMetadata(String.Empty, AddressOf OnZDirectorioDondeSeHaceLaCopiaPropertyChanged))
     ''' <summary>
     ''' The folder picker's ZText is also bound TwoWay to this property. The loop stops because WPF
     ''' only calls this callback when the new value differs from the old one.
     ''' </summary>
     Private Shared Sub OnZDirectorioDondeSeHaceLaCopiaPropertyChanged(target As DependencyObject, e As DependencyPropertyChangedEventArgs)
-        Dim controlCheckBox = TryCast(target, UC_CopiaDeSeguridad)
-        controlCheckBox.TextBoxNombreDirectorioDondeSeHaceLaCopia.ZText = Convert.ToString(e.NewValue)
+        Dim controlCopiaDeSeguridad = TryCast(target, UC_CopiaDeSeguridad)
+        controlCopiaDeSeguridad.TextBoxNombreDirectorioDondeSeHaceLaCopia.ZText = Convert.ToString(e.NewValue)
     End Sub
     ''' <summary>
     ''' This fires for user edits and also for values pushed in by a restore, so ZValueChanged is
     ''' raised during initialization too.
     ''' </summary>
-    Private Sub TextBoxNombreDirectorioCopia_ZValueChanged(sender As Object, e As RoutedEventArgs) Handles TextBoxNombreDirectorioDondeSeHaceLaCopia.ZTextChanged
+    Private Sub TextBoxNombreDirectorioDondeSeHaceLaCopia_ZTextChanged(sender As Object, e As RoutedEventArgs) Handles TextBoxNombreDirectorioDondeSeHaceLaCopia.ZTextChanged
         Me.ZDirectorioDondeSeHaceLaCopia = Me.TextBoxNombreDirectorioDondeSeHaceLaCopia.ZText
         OnValueChanged()
     End Sub
@@ -80,8 +80,7 @@ Public Class UC_CopiaDeSeguridad
         Get
             ' Convert.ToBoolean turns a stored Nothing into False, so this getter never returns an
             ' empty Boolean? and .Value in Memento cannot throw.
-            Dim resultado As New Boolean?(Convert.ToBoolean(GetValue(ZCheckBoxHacerCopiasDeSeguridadProperty)))
-            Return resultado
+            Return New Boolean?(Convert.ToBoolean(GetValue(ZCheckBoxHacerCopiasDeSeguridadProperty)))
         End Get
         Set(ByVal value As Boolean?)
             SetValue(ZCheckBoxHacerCopiasDeSeguridadProperty, value)
@@ -90,24 +89,24 @@ Public Class UC_CopiaDeSeguridad
     Public Shared ReadOnly ZCheckBoxHacerCopiasDeSeguridadProperty As DependencyProperty = DependencyProperty.Register("ZCheckBoxHacerCopiasDeSeguridad",
                                                                                                          GetType(Boolean?),
                                                                                                          GetType(UC_CopiaDeSeguridad),
-                                                                                                         New PropertyMetadata(CType(False, Boolean?), AddressOf OnZcheckBoxCopiarNombreChanged))
+                                                                                                         New PropertyMetadata(CType(False, Boolean?), AddressOf OnZCheckBoxHacerCopiasDeSeguridadChanged))
     ''' <summary>
     ''' Setting IsChecked raises Checked or Unchecked, and those handlers write the same value back.
     ''' That write changes nothing, so this callback does not run again, but ZValueChanged is still
     ''' raised.
     ''' </summary>
-    Private Shared Sub OnZcheckBoxCopiarNombreChanged(target As DependencyObject, e As DependencyPropertyChangedEventArgs)
-        Dim controlCheckBox = TryCast(target, UC_CopiaDeSeguridad)
-        controlCheckBox.CheckBoxHacerCopiasDeSeguridad.IsChecked = CType(e.NewValue, Boolean?)
+    Private Shared Sub OnZCheckBoxHacerCopiasDeSeguridadChanged(target As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim controlCopiaDeSeguridad = TryCast(target, UC_CopiaDeSeguridad)
+        controlCopiaDeSeguridad.CheckBoxHacerCopiasDeSeguridad.IsChecked = CType(e.NewValue, Boolean?)
     End Sub
-    Private Sub CheckBoxCopiarNombre_Checked(sender As Object, e As RoutedEventArgs) Handles CheckBoxHacerCopiasDeSeguridad.Checked
+    Private Sub CheckBoxHacerCopiasDeSeguridad_Checked(sender As Object, e As RoutedEventArgs) Handles CheckBoxHacerCopiasDeSeguridad.Checked
         Me.ZCheckBoxHacerCopiasDeSeguridad = True
         OnValueChanged()
         ' Marking the event handled keeps the inner CheckBox events from bubbling out of the
         ' control. Parents see only ZValueChanged.
         e.Handled = True
     End Sub
-    Private Sub CheckBoxCopiarNombre_Unchecked(sender As Object, e As RoutedEventArgs) Handles CheckBoxHacerCopiasDeSeguridad.Unchecked
+    Private Sub CheckBoxHacerCopiasDeSeguridad_Unchecked(sender As Object, e As RoutedEventArgs) Handles CheckBoxHacerCopiasDeSeguridad.Unchecked
         Me.ZCheckBoxHacerCopiasDeSeguridad = False
         OnValueChanged()
         e.Handled = True
@@ -120,10 +119,9 @@ Public Class UC_CopiaDeSeguridad
             ' Inside this getter the declaring type is UC_CopiaDeSeguridad, so the key is
             ' "UC_CopiaDeSeguridad". It is the INI section name and must equal the one built in
             ' AuxKaretakerRecuperarMemento.
-            Dim objetoRecuperado As New CopiaDeSeguridadMemento With {.ClaveMemento = System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.Name,
-                                                                      .CheckBoxHacerCopiasDeSeguridad = Me.ZCheckBoxHacerCopiasDeSeguridad.Value,
-                                                                      .DirectorioDondeSeHaceLaCopia = Me.ZDirectorioDondeSeHaceLaCopia}
-            Return objetoRecuperado
+            Return New CopiaDeSeguridadMemento With {.ClaveMemento = System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.Name,
+                                                     .CheckBoxHacerCopiasDeSeguridad = Me.ZCheckBoxHacerCopiasDeSeguridad.Value,
+                                                     .DirectorioDondeSeHaceLaCopia = Me.ZDirectorioDondeSeHaceLaCopia}
         End Get
         Set(value As CopiaDeSeguridadMemento)
             ' A null memento leaves the current values untouched.
@@ -138,12 +136,12 @@ Public Class UC_CopiaDeSeguridad
     End Property
 
 
-    Private Sub AuxKaretakerGuardarMemento(ByVal paramAjustesDeFormatoMemento As CopiaDeSeguridadMemento)
+    Private Sub AuxKaretakerGuardarMemento(ByVal paramCopiaDeSeguridadMemento As CopiaDeSeguridadMemento)
 
-        If paramAjustesDeFormatoMemento Is Nothing Then Exit Sub
+        If paramCopiaDeSeguridadMemento Is Nothing Then Exit Sub
         Try
 
-            Dim valorNombreSeccion = paramAjustesDeFormatoMemento.ClaveMemento
+            Dim valorNombreSeccion = paramCopiaDeSeguridadMemento.ClaveMemento
             ' The module name without its extension is the file name passed to IniFile. For
             ' example, "H_RenameImagenes2021.exe" gives "H_RenameImagenes2021".
             Dim valorNombreArchivo = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodInfo.GetCurrentMethod.Module.Name)
@@ -151,8 +149,8 @@ Public Class UC_CopiaDeSeguridad
                 ' The key is "CheckBoxCopiarNombre", not the property name. The read in
                 ' AuxKaretakerRecuperarMemento uses the same literal, so both must change
                 ' together.
-                archivoIniFile.WriteValue(valorNombreSeccion, "CheckBoxCopiarNombre", paramAjustesDeFormatoMemento.CheckBoxHacerCopiasDeSeguridad)
-                archivoIniFile.WriteValue(valorNombreSeccion, "DirectorioDondeSeHaceLaCopia", paramAjustesDeFormatoMemento.DirectorioDondeSeHaceLaCopia)
+                archivoIniFile.WriteValue(valorNombreSeccion, "CheckBoxCopiarNombre", paramCopiaDeSeguridadMemento.CheckBoxHacerCopiasDeSeguridad)
+                archivoIniFile.WriteValue(valorNombreSeccion, "DirectorioDondeSeHaceLaCopia", paramCopiaDeSeguridadMemento.DirectorioDondeSeHaceLaCopia)
                 ' Flush is called before the Using block ends so the values are written out before
                 ' the file is disposed.
                 archivoIniFile.Flush()

@@ -32,7 +32,7 @@ Public Class Uc_HerramientaCambioNombre
     Public Sub New()
 
         Me.SeEscribeElLog = True
-        Me._Contadores = New DiccionarioContadores
+        Me.Contadores = New DiccionarioContadores
         Me.campoColeccionObservableOfItemUnaImagen = New ColeccionObservableOfItemUnaImagen
         ' Created here so AccionCopiaFicheros and Validacion have an object to read before the
         ' first composition.
@@ -776,8 +776,8 @@ Public Class Uc_HerramientaCambioNombre
 
         If String.IsNullOrWhiteSpace(strTextoPregunta) = False Then
             ControlComboBoxComponerNombreDerecho.ZTextoSelectedItem = strTextoPregunta
-            Dim test As New Microsoft.VisualBasic.Devices.Audio
-            test.PlaySystemSound(System.Media.SystemSounds.Asterisk)
+            Dim sonido As New Microsoft.VisualBasic.Devices.Audio
+            sonido.PlaySystemSound(System.Media.SystemSounds.Asterisk)
         End If
 
         e.Handled = True
@@ -813,11 +813,9 @@ Public Class Uc_HerramientaCambioNombre
 
     Private Sub AuxiliarAccionVerImagenSeleccionada()
 
-        Dim objListView As ListView
         Dim objFotoSeleccionada As ItemUnaImagen
 
-        objListView = Me.ListViewListaFicherosOriginales
-        objFotoSeleccionada = DirectCast(objListView.SelectedItem, ItemUnaImagen)
+        objFotoSeleccionada = DirectCast(Me.ListViewListaFicherosOriginales.SelectedItem, ItemUnaImagen)
 
         If objFotoSeleccionada Is Nothing Then Return
 
@@ -979,9 +977,7 @@ Public Class Uc_HerramientaCambioNombre
 
         ' Every flag is reset to True first so flags from an earlier call do not linger.
         For i As Integer = 0 To Me.ZColeccionObservableOfItemUnaImagen.Count - 1
-            Dim objItemUnaImagenOFF As ItemUnaImagen
-            objItemUnaImagenOFF = Me.ZColeccionObservableOfItemUnaImagen(i)
-            objItemUnaImagenOFF.IsUnNombreValido = True
+            Me.ZColeccionObservableOfItemUnaImagen(i).IsUnNombreValido = True
         Next
 
         '___________________________________________________________
@@ -1202,10 +1198,9 @@ Public Class Uc_HerramientaCambioNombre
         ' The shared flag makes that echo return at once.
         SemaforoScrollChanged = True
 
-        Dim control As ScrollViewer = TryCast(sender, ScrollViewer)
         ' ScrollChanged is a bubbling routed event, so scrolling inside the ListView's own scroll
         ' viewer also reaches this handler. Only the outer viewer's offsets are mirrored.
-        If control Is ScrollViewerListaOriginal Then
+        If sender Is ScrollViewerListaOriginal Then
             ScrollViewerListaModificada.ScrollToVerticalOffset(e.VerticalOffset)
             ScrollViewerListaModificada.ScrollToHorizontalOffset(e.HorizontalOffset)
         End If
@@ -1219,8 +1214,7 @@ Public Class Uc_HerramientaCambioNombre
         If SemaforoScrollChanged Then Return
         SemaforoScrollChanged = True
 
-        Dim control As ScrollViewer = TryCast(sender, ScrollViewer)
-        If control Is ScrollViewerListaModificada Then
+        If sender Is ScrollViewerListaModificada Then
             ScrollViewerListaOriginal.ScrollToVerticalOffset(e.VerticalOffset)
             ScrollViewerListaOriginal.ScrollToHorizontalOffset(e.HorizontalOffset)
         End If
@@ -1262,10 +1256,8 @@ Public Class Uc_HerramientaCambioNombre
 
 
         Dim control As ListView
-        Dim objItemUnaImagen As ItemUnaImagen
 
         control = DirectCast(sender, ListView)
-        objItemUnaImagen = DirectCast(control.SelectedItem, ItemUnaImagen)
 
 
         ' The selection is copied across by object, so it only takes effect when the other list

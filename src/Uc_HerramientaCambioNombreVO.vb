@@ -53,8 +53,7 @@ Public Class Uc_HerramientaCambioNombreVO
 
     'CreateNew es una función de fábrica.
     Public Shared Function CreateNew() As Uc_HerramientaCambioNombreVO
-        Dim NewObj As New Uc_HerramientaCambioNombreVO
-        Return NewObj
+        Return New Uc_HerramientaCambioNombreVO
     End Function
 
     Public Shared Function Create(paramObjetoUnaImagen As ItemUnaImagen) As Uc_HerramientaCambioNombreVO
@@ -116,8 +115,8 @@ Public Class Uc_HerramientaCambioNombreVO
         '-Ponemos el LOCK---------------------------------------------
         SyncLock messagesLock
 
-            Dim sbIzquierda As String = AuxiliarTratarComboBoxNombre(Me.MementoNombreIzquierdo, Me.MementoAjustesDeFormato, Me.MementoFormatoFechaHora, Me.ObjetoUnaImagen)
-            Dim sbCentro As String = AuxiliarTratarComboBoxNombre(Me.MementoNombreCentro, Me.MementoAjustesDeFormato, Me.MementoFormatoFechaHora, Me.ObjetoUnaImagen)
+            Dim strIzquierda As String = AuxiliarTratarComboBoxNombre(Me.MementoNombreIzquierdo, Me.MementoAjustesDeFormato, Me.MementoFormatoFechaHora, Me.ObjetoUnaImagen)
+            Dim strCentro As String = AuxiliarTratarComboBoxNombre(Me.MementoNombreCentro, Me.MementoAjustesDeFormato, Me.MementoFormatoFechaHora, Me.ObjetoUnaImagen)
 
             'Insertar Subrayado y guion se excluyen mútuamente
             'Esto no simpre ha sido así.
@@ -127,39 +126,39 @@ Public Class Uc_HerramientaCambioNombreVO
             If Me.MementoAjustesDeFormato.InsertarSubrayado Then
                 ' Only a non-blank center or right part gets a separator, and the left part never
                 ' does. Example: "Viaje", "0001" and a blank right part give "Viaje_0001".
-                If Not String.IsNullOrWhiteSpace(sbCentro) Then
-                    sbCentro = "_" & sbCentro
+                If Not String.IsNullOrWhiteSpace(strCentro) Then
+                    strCentro = "_" & strCentro
                 End If
             End If
 
             'Insertar un guion a la izquierda de la cadena central si procede
             If Me.MementoAjustesDeFormato.InsertarGuion Then
-                If Not String.IsNullOrWhiteSpace(sbCentro) Then
-                    sbCentro = "-" & sbCentro
+                If Not String.IsNullOrWhiteSpace(strCentro) Then
+                    strCentro = "-" & strCentro
                 End If
             End If
 
-            Dim sbDerecha As String = AuxiliarTratarComboBoxNombre(Me.MementoNombreDerecho, Me.MementoAjustesDeFormato, Me.MementoFormatoFechaHora, Me.ObjetoUnaImagen)
+            Dim strDerecha As String = AuxiliarTratarComboBoxNombre(Me.MementoNombreDerecho, Me.MementoAjustesDeFormato, Me.MementoFormatoFechaHora, Me.ObjetoUnaImagen)
 
             'La parte central y derecha del nombre puede llevar un guión o subrayado de separación
 
             ' Insertar subrayado en la cadena derecha si procede
             If Me.MementoAjustesDeFormato.InsertarSubrayado Then
-                If Not String.IsNullOrWhiteSpace(sbDerecha) Then
-                    sbDerecha = "_" & sbDerecha
+                If Not String.IsNullOrWhiteSpace(strDerecha) Then
+                    strDerecha = "_" & strDerecha
                 End If
             End If
 
             'Insertar un guion a la izquierda de la cadena derecha si procede
             If Me.MementoAjustesDeFormato.InsertarGuion Then
-                If Not String.IsNullOrWhiteSpace(sbDerecha) Then
-                    sbDerecha = "-" & sbDerecha
+                If Not String.IsNullOrWhiteSpace(strDerecha) Then
+                    strDerecha = "-" & strDerecha
                 End If
             End If
 
 
             'Construimos el nombre nuevo
-            Dim nombreNuevo As String = String.Concat(sbIzquierda, sbCentro, sbDerecha)
+            Dim nombreNuevo As String = String.Concat(strIzquierda, strCentro, strDerecha)
 
             'Si el nombre nuevo viene vacío le damos el valor del número de secuencia para que no quede un nombre vacío
             If String.IsNullOrWhiteSpace(nombreNuevo) Then
@@ -247,9 +246,7 @@ Public Class Uc_HerramientaCambioNombreVO
                     ' https://learn.microsoft.com/es-es/dotnet/visual-basic/developing-apps/programming/computer-resources/how-to-format-dates-and-times
                     ' https://learn.microsoft.com/es-es/dotnet/standard/base-types/custom-date-and-time-format-strings
 
-                    Dim cadenaConFormatoFecha As String = fechaConFormatoDeSistema.ToString(formatoaveriguado, CultureInfo.CurrentCulture)
-
-                    resultado = cadenaConFormatoFecha
+                    resultado = fechaConFormatoDeSistema.ToString(formatoaveriguado, CultureInfo.CurrentCulture)
                 Case 3
                     'El item 3 es nombre de archivo original sin la extensión
                     'En este caso sí que puede ser blanco y lo más sencillo es meter cadena vacía y punto.
@@ -277,9 +274,7 @@ Public Class Uc_HerramientaCambioNombreVO
                     ' https://learn.microsoft.com/es-es/dotnet/visual-basic/developing-apps/programming/computer-resources/how-to-format-dates-and-times
                     ' https://learn.microsoft.com/es-es/dotnet/standard/base-types/custom-date-and-time-format-strings
 
-                    Dim cadenaConFormatoFecha As String = fechaMomentoDeLaOperacionConFormatoDeSistema.ToString(formatoaveriguado, CultureInfo.CurrentCulture)
-
-                    resultado = cadenaConFormatoFecha
+                    resultado = fechaMomentoDeLaOperacionConFormatoDeSistema.ToString(formatoaveriguado, CultureInfo.CurrentCulture)
                 ' An index outside -1..4 does not throw. The message text is returned and becomes
                 ' part of the new file name.
                 Case Else

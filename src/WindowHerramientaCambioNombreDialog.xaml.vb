@@ -84,8 +84,7 @@ Public Class WindowHerramientaCambioNombreDialog
                     Height = inif.GetDouble(sectionName, "Height", 0)
                 End If
                 Topmost = inif.GetBoolean(sectionName, "Topmost", False)
-                ' The default 0 is WindowState.Normal.
-                WindowState = inif.GetInt32(sectionName, "WindowState", 0)
+                WindowState = inif.GetInt32(sectionName, "WindowState", WindowState.Normal)
             End Using
         Catch ex As Exception
             ' The original exception stays as the inner exception, and the message names the INI
@@ -157,7 +156,7 @@ Public Class WindowHerramientaCambioNombreDialog
             swUna.Flush()
             rutinaMsg = swUna.ToString
         End Using
-        Dim wdCabecera As New Dll_Wpf_UC_Libreria_2020.WindowMuestraMensaje With {.ZCabecera = "Ayuda", .ZMensaje = (rutinaMsg)}
+        Dim wdCabecera As New Dll_Wpf_UC_Libreria_2020.WindowMuestraMensaje With {.ZCabecera = "Ayuda", .ZMensaje = rutinaMsg}
         wdCabecera.ShowDialog()
         e.Handled = True
     End Sub
