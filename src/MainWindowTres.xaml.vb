@@ -82,7 +82,7 @@ Partial Public Class MainWindowTres
                 ' geometry was saved.
                 Topmost = ficheroIni.GetBoolean(nombreSeccion, NameOf(Topmost), False)
                 MenuVentanaSiempreVisible.IsChecked = Topmost
-                WindowState = ficheroIni.GetInt32(nombreSeccion, NameOf(WindowState), 0)
+                WindowState = ficheroIni.GetInt32(nombreSeccion, NameOf(WindowState), WindowState.Normal)
             End Using
             '
             Uc_02MainAplicacion.LeerDatosDeIni()
@@ -212,8 +212,8 @@ Partial Public Class MainWindowTres
     ''' <param name="e"></param>
     Private Sub MenuEdicionCopyCmd_Executed(sender As Object, e As System.Windows.Input.ExecutedRoutedEventArgs)
         Dim colorigen As New System.Collections.Specialized.StringCollection()
-        For Each lg In Uc_02MainAplicacion.coleccionObservable.ToListIsSelectedTrue()
-            colorigen.Add(lg.NombreFicheroORIGINAL.FullName) 'origen, su uri
+        For Each item In Uc_02MainAplicacion.coleccionObservable.ToListIsSelectedTrue()
+            colorigen.Add(item.NombreFicheroORIGINAL.FullName) 'origen, su uri
         Next
         Clipboard.Clear() 'Limpiar el Portapapeles
         ' SetFileDropList throws on an empty collection. MenuEdicionCopyCmd_CanExecute enables
@@ -648,13 +648,7 @@ Partial Public Class MainWindowTres
             End Using
 
 
-            Dim miFichero As FileInfo = Nothing
-            Dim ensamblado As Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-            miFichero = New FileInfo(ensamblado.Location)
-
-            Dim dir As String = ""
-            dir = "http://documentacion.example/informatica/herramientas2022/H_FotosRenameImagenes2021-2024/2021_10_27_Renameimagenes2021.html"
-            Process.Start(New ProcessStartInfo(dir) With {.UseShellExecute = True})
+            Process.Start(New ProcessStartInfo("http://documentacion.example/informatica/herramientas2022/H_FotosRenameImagenes2021-2024/2021_10_27_Renameimagenes2021.html") With {.UseShellExecute = True})
 
         Catch ex As Exception
 

@@ -47,8 +47,7 @@ Public Class MenuArchivoSaveAsCommand
             If IsNothing(parameter) Then
                 Return False
             Else
-                Dim resultado As ValidationResult = New ValidationResult(False, "Error indefinido")
-                Return resultado.IsValid
+                Return New ValidationResult(False, "Error indefinido").IsValid
             End If
         End Get
     End Property

@@ -34,14 +34,14 @@ Public NotInheritable Class TextBoxLoadNombreFicheroCommand
 
     Private Sub cmdExecute(parameter As Object)
         If Not IsNothing(parameter) Then
-            Dim cx As TextBox = TryCast(parameter, TextBox)
-            If Not IsNothing(cx) Then
+            Dim tb As TextBox = TryCast(parameter, TextBox)
+            If Not IsNothing(tb) Then
                 Dim openFileDialog As Microsoft.Win32.OpenFileDialog = New Microsoft.Win32.OpenFileDialog()
                 openFileDialog.Title = "Abrir archivo ..."
-                If Not String.IsNullOrEmpty(cx.Text) Then
+                If Not String.IsNullOrEmpty(tb.Text) Then
                     ' Pre-filling the dialog with the current text lets it open on the path
                     ' already typed. An empty box leaves the dialog's default.
-                    openFileDialog.FileName = cx.Text
+                    openFileDialog.FileName = tb.Text
 
                 End If
                 openFileDialog.Filter = "Todos los archivos (*.*)|*.*"
@@ -54,7 +54,7 @@ Public NotInheritable Class TextBoxLoadNombreFicheroCommand
                 ' ShowDialog returns a nullable Boolean. Only True, meaning the user confirmed,
                 ' writes back, so cancelling or closing leaves the text untouched.
                 If result IsNot Nothing AndAlso result.Value Then
-                    cx.Text = openFileDialog.FileName
+                    tb.Text = openFileDialog.FileName
                 End If
             End If
         End If

@@ -71,7 +71,7 @@ Class Uc_02MainAplicacion
         'Este simplemente captura y traslada el texto, El problema esta en el control que lo recibe
         Try
 
-            Dim ListaFinal As List(Of H_RenameImagenes2021.LayerModelo.ItemUnaImagen) = Await Task.Run(Function()
+            Await Task.Run(Function()
 
                                                                                                            cargador.ExecuteTrabajo()
                                                                                                            Return cargador.ListaItemUnaImagenFinal
@@ -311,9 +311,8 @@ Class Uc_02MainAplicacion
 
     Friend Sub ExecuteButtonCambioDeNombre()
         Dim dialogo As New WindowHerramientaCambioNombreDialog With {.ZColeccionObservableOfItemUnaImagen = coleccionObservable}
-        Dim resultado As Boolean? = dialogo.ShowDialog()
         ' A Nothing result from ShowDialog counts the same as False.
-        If resultado Then
+        If dialogo.ShowDialog() Then
             ' On OK the collection returned by the dialog replaces the field.
             coleccionObservable = dialogo.ZColeccionObservableOfItemUnaImagen
             MyListBoxFotos.DataContext = coleccionObservable
@@ -379,10 +378,6 @@ Class Uc_02MainAplicacion
     ''' One handler for both combos: whichever changed, both current values are read and applied.
     ''' </summary>
     Private Sub ComboBoxOrdenarPor1_SelectionChanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles ComboBoxOrdenarPor1.SelectionChanged, ComboBoxOrdenacionAscendente1.SelectionChanged
-
-        ' Both combo types must derive from ComboBox for this cast to succeed.
-        Dim obj = CType(sender, ComboBox)
-        Dim mitexto As String = obj.SelectedItem
 
         Dim ordenarFotosPor As OrdenarFotosPorE = ComboBoxOrdenarPor1.ZValorEnumeracion
         Dim sortOrder As SortOrderE = ComboBoxOrdenacionAscendente1.ZValorEnumeracion

@@ -96,8 +96,7 @@ Namespace Util.Menus
                 Dim atributoFechaCompilacion As Attribute = Attribute.GetCustomAttribute(thisApp, GetType(FechaCompilacionAttribute))
 
                 If atributoFechaCompilacion IsNot Nothing And TypeOf atributoFechaCompilacion Is FechaCompilacionAttribute Then
-                    Dim varUnCast As FechaCompilacionAttribute = DirectCast(atributoFechaCompilacion, FechaCompilacionAttribute)
-                    nFecha = varUnCast.FechaDeCompilacion
+                    nFecha = DirectCast(atributoFechaCompilacion, FechaCompilacionAttribute).FechaDeCompilacion
                     _FechaCompilacion = $"Compilada: {nFecha.Year:0000}/{nFecha.Month:00}/{nFecha.Day:00} T {nFecha.Hour:00}:{nFecha.Minute:00} "
                 End If
             End If
