@@ -98,10 +98,9 @@ Public MustInherit Class ComboBoxComponerNombreBase
     End Sub
     Public Property ZTextoSelectedItem() As String
         Get
-            ' Assigning to the property name sets the return value, so the typed text is
-            ' returned when nothing is selected.
+            ' The typed text is returned when nothing is selected.
             If SelectedItem Is Nothing Then
-                ZTextoSelectedItem = Me.Text
+                Return Me.Text
             Else
                 Return CStr(Me.SelectedValue)
             End If

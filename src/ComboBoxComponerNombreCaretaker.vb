@@ -21,8 +21,7 @@ Public Class ComboBoxComponerNombreCaretaker
                 ' Missing keys fall back to editable, not read-only, index 0 and empty text.
                 comboBoxComponerNombreBaseVO.IsEditable = (iniFile.GetBoolean(strClaveMemento, "IsEditable", True))
                 comboBoxComponerNombreBaseVO.IsReadOnly = (iniFile.GetBoolean(strClaveMemento, "IsReadOnly", False))
-                Dim selectedIndex As Integer = iniFile.GetInt32(strClaveMemento, "SelectedIndex", 0)
-                comboBoxComponerNombreBaseVO.SelectedIndex = selectedIndex
+                comboBoxComponerNombreBaseVO.SelectedIndex = iniFile.GetInt32(strClaveMemento, "SelectedIndex", 0)
                 comboBoxComponerNombreBaseVO.TextoSelectedItem = (iniFile.GetString(strClaveMemento, "SelectedItem", String.Empty))
             End Using
 

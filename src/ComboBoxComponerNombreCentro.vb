@@ -49,8 +49,7 @@ Public Class ComboBoxComponerNombreCentro
 
             'Usar siempre el nombre de la clase para que no sea más de una memoria
             Dim strClaveMemento As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
-            Dim comboBoxComponerNombreBaseVO As ComboBoxMemento = comboBoxComponerNombreCaretaker.LeerDatosDeIni(strClaveMemento)
-            Return comboBoxComponerNombreBaseVO
+            Return comboBoxComponerNombreCaretaker.LeerDatosDeIni(strClaveMemento)
         End Get
         Set(value As ComboBoxMemento)
 

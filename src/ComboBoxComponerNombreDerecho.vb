@@ -48,8 +48,7 @@ Public Class ComboBoxComponerNombreDerecho
 
             'Usar siempre el nombre de la clase para que no sea más de una memoria
             Dim strClaveMemento As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
-            Dim comboBoxComponerNombreBaseVO As ComboBoxMemento = comboBoxComponerNombreCaretaker.LeerDatosDeIni(strClaveMemento)
-            Return comboBoxComponerNombreBaseVO
+            Return comboBoxComponerNombreCaretaker.LeerDatosDeIni(strClaveMemento)
         End Get
         Set(value As ComboBoxMemento)
 

@@ -84,7 +84,7 @@ Public Class ComboBoxComponerNombreFicheroExtension
             If SelectedItem IsNot Nothing Then
                 Return CStr(Me.SelectedValue)
             Else
-                ZTextoSelectedItem = Me.Text
+                Return Me.Text
             End If
         End Get
         Set(value As String)
@@ -150,8 +150,7 @@ Public Class ComboBoxComponerNombreFicheroExtension
 
             'Usar siempre el nombre de la clase para que no sea más de una memoria
             Dim strClaveMemento As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
-            Dim comboBoxComponerNombreBaseVO As ComboBoxMemento = comboBoxComponerNombreCaretaker.LeerDatosDeIni(strClaveMemento)
-            Return comboBoxComponerNombreBaseVO
+            Return comboBoxComponerNombreCaretaker.LeerDatosDeIni(strClaveMemento)
         End Get
         Set(value As ComboBoxMemento)
 

@@ -18,7 +18,7 @@ Public Class ComboBoxOrdenacionAscendente
     ''' Handlers live in the routed-event system, so the RaiseEvent block stays empty and
     ''' ZOnZValueChanged raises the event.
     ''' </summary>
-    Public Shadows Custom Event ZValueChanged As RoutedEventHandler
+    Public Custom Event ZValueChanged As RoutedEventHandler
         AddHandler(value As RoutedEventHandler)
             Me.AddHandler(ZValueChangedEventArgs, value)
         End AddHandler
@@ -119,15 +119,12 @@ Public Class ComboBoxOrdenacionAscendente
             If strValorSeleccion Is Nothing Then
                 Return LayerModelo.SortOrderE.None
             Else
-                ZValorEnumeracion = CType([Enum].Parse(enumerationType, strValorSeleccion), LayerModelo.SortOrderE)
-                Return ZValorEnumeracion
+                Return CType([Enum].Parse(enumerationType, strValorSeleccion), LayerModelo.SortOrderE)
             End If
         End Get
         Set(value As LayerModelo.SortOrderE)
 
-            Dim strValor As String = value.ToString()
-
-            Me.SelectedItem = strValor
+            Me.SelectedItem = value.ToString()
         End Set
     End Property
 
@@ -135,14 +132,13 @@ Public Class ComboBoxOrdenacionAscendente
         Get
             ' The key is the declaring type name, "ComboBoxOrdenacionAscendente". It must
             ' match the key CaretakerMemento reads.
-            Dim oComboBoxMementoModel As New ComboBoxMemento With {
+            Return New ComboBoxMemento With {
                 .ClaveMemento = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name,
                 .IsEditable = IsEditable,
                 .IsReadOnly = IsReadOnly,
                 .SelectedIndex = Me.SelectedIndex,
                 .TextoSelectedItem = ZTextoSelectedItem
             }
-            Return oComboBoxMementoModel
         End Get
         Set(value As ComboBoxMemento)
             If value Is Nothing Then
@@ -162,9 +158,8 @@ Public Class ComboBoxOrdenacionAscendente
         Get
             Dim oCaretaker As New ComboBoxComponerNombreCaretaker()
             Dim strClaveMemento As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
-            Dim objMemento As ComboBoxMemento = oCaretaker.LeerDatosDeIni(strClaveMemento)
             'restore values
-            Return objMemento
+            Return oCaretaker.LeerDatosDeIni(strClaveMemento)
 
         End Get
         Set(value As ComboBoxMemento)

@@ -15,7 +15,7 @@ Public Class ComboBoxOrdenarPor
     ''' </summary>
     Private Shared ReadOnly ZValueChangedEventArgs As RoutedEvent = EventManager.RegisterRoutedEvent("ZValueChanged", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(ComboBoxOrdenarPor))
 
-    Public Shadows Custom Event ZValueChanged As RoutedEventHandler
+    Public Custom Event ZValueChanged As RoutedEventHandler
         AddHandler(value As RoutedEventHandler)
             Me.AddHandler(ZValueChangedEventArgs, value)
         End AddHandler
@@ -122,29 +122,25 @@ Public Class ComboBoxOrdenarPor
             If strValorSeleccion Is Nothing Then
                 Return LayerModelo.OrdenarFotosPorE.None
             Else
-                ZValorEnumeracion = CType([Enum].Parse(enumerationType, strValorSeleccion), LayerModelo.OrdenarFotosPorE)
-                Return ZValorEnumeracion
+                Return CType([Enum].Parse(enumerationType, strValorSeleccion), LayerModelo.OrdenarFotosPorE)
             End If
         End Get
         Set(value As LayerModelo.OrdenarFotosPorE)
 
-            Dim strValor As String = value.ToString()
-
-            Me.SelectedItem = strValor
+            Me.SelectedItem = value.ToString()
         End Set
     End Property
 
     Public Property Memento() As ComboBoxMemento
         Get
             ' ClaveMemento becomes "ComboBoxOrdenarPor", the INI section for this combo.
-            Dim oComboBoxMementoModel As New ComboBoxMemento With {
+            Return New ComboBoxMemento With {
                 .ClaveMemento = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name,
                 .IsEditable = IsEditable,
                 .IsReadOnly = IsReadOnly,
                 .SelectedIndex = Me.SelectedIndex,
                 .TextoSelectedItem = ZTextoSelectedItem
             }
-            Return oComboBoxMementoModel
         End Get
         Set(value As ComboBoxMemento)
             If value Is Nothing Then
@@ -165,9 +161,8 @@ Public Class ComboBoxOrdenarPor
             Dim oCaretaker As New ComboBoxComponerNombreCaretaker()
             ' Must equal the key written by Memento. Both take the declaring type name.
             Dim strClaveMemento As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
-            Dim objMemento As ComboBoxMemento = oCaretaker.LeerDatosDeIni(strClaveMemento)
             'restore values
-            Return objMemento
+            Return oCaretaker.LeerDatosDeIni(strClaveMemento)
 
         End Get
         Set(value As ComboBoxMemento)

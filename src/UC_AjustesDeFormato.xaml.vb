@@ -149,7 +149,7 @@ Public Class UC_AjustesDeFormato
         Get 'Recuperamos los datos desde los controles
             ' Each checkbox must hold True or False here. Calling .Value on an empty Nullable
             ' throws, so an indeterminate checkbox would break saving.
-            Dim aOrigenDeDatos = New AjustesDeFormatoMemento() With {
+            Return New AjustesDeFormatoMemento() With {
                 .ClaveMemento = MethodBase.GetCurrentMethod().DeclaringType.Name,
                 .NumeroDeSecuencia = Me.ZNumeroDeSecuencia,
                 .ConservarNumeroSecuencia = Me.ZcheckBoxConservarNumeroSecuencia.Value,
@@ -157,7 +157,6 @@ Public Class UC_AjustesDeFormato
                 .InsertarGuion = Me.ZcheckBoxFormatoInsertarGuion.Value,
                 .NumeroIntervalo = Me.ZNumeroIntervalo
             }
-            Return aOrigenDeDatos
         End Get
         Set(value As AjustesDeFormatoMemento)
             ' A Nothing memento leaves the controls as they are.
@@ -214,7 +213,7 @@ Public Class UC_AjustesDeFormato
                 oIniFile.Flush()
             End Using
         Catch ex As Exception
-            Dim ObjetoException As String
+            Dim strMensaje As String
             Using outputStrEx As New StringWriter(CultureInfo.CurrentCulture)
                 outputStrEx.WriteLine("----")
                 outputStrEx.WriteLine("{0,-16} [{1}]", "Fecha local ", DateTime.Now.ToString("F", CultureInfo.CurrentCulture))
@@ -236,12 +235,12 @@ Public Class UC_AjustesDeFormato
                 End If
                 outputStrEx.WriteLine("/ Eof")
                 outputStrEx.Flush()
-                ObjetoException = outputStrEx.ToString()
+                strMensaje = outputStrEx.ToString()
             End Using
-            My.Application.WriteEntryError(ObjetoException)
+            My.Application.WriteEntryError(strMensaje)
             ' We log first and then rethrow with the full log text as the message. The caller
             ' still sees the failure, and the original exception is kept as the inner one.
-            Throw New Exception(ObjetoException, ex)
+            Throw New Exception(strMensaje, ex)
         End Try
     End Sub
     ''' <summary>
@@ -251,20 +250,20 @@ Public Class UC_AjustesDeFormato
         Try
             Dim NombreArchivoIni As String = Path.GetFileNameWithoutExtension(MethodBase.GetCurrentMethod().Module.Name)
             Dim nombreSeccionIni As String = MethodBase.GetCurrentMethod().DeclaringType.Name
-            Dim objTemp As New AjustesDeFormatoMemento
+            Dim objMemento As New AjustesDeFormatoMemento
             Using oIniFile As New IniFile(NombreArchivoIni)
-                objTemp.ClaveMemento = nombreSeccionIni
+                objMemento.ClaveMemento = nombreSeccionIni
                 ' Defaults when a key is missing: "001", False, False, False and "1". These differ
                 ' from Reset, which gives True for keeping the number and for the underscore.
-                objTemp.NumeroDeSecuencia = oIniFile.GetString(nombreSeccionIni, "NumeroDeSecuencia", "001")
-                objTemp.ConservarNumeroSecuencia = oIniFile.GetBoolean(nombreSeccionIni, "ConservarNumeroSecuencia", False)
-                objTemp.InsertarSubrayado = oIniFile.GetBoolean(nombreSeccionIni, "FormatoInsertarSubrayado", False)
-                objTemp.InsertarGuion = oIniFile.GetBoolean(nombreSeccionIni, "FormatoInsertarGuion", False)
-                objTemp.NumeroIntervalo = oIniFile.GetString(nombreSeccionIni, "NumeroIntervalo", "1")
+                objMemento.NumeroDeSecuencia = oIniFile.GetString(nombreSeccionIni, "NumeroDeSecuencia", "001")
+                objMemento.ConservarNumeroSecuencia = oIniFile.GetBoolean(nombreSeccionIni, "ConservarNumeroSecuencia", False)
+                objMemento.InsertarSubrayado = oIniFile.GetBoolean(nombreSeccionIni, "FormatoInsertarSubrayado", False)
+                objMemento.InsertarGuion = oIniFile.GetBoolean(nombreSeccionIni, "FormatoInsertarGuion", False)
+                objMemento.NumeroIntervalo = oIniFile.GetString(nombreSeccionIni, "NumeroIntervalo", "1")
             End Using
-            Return objTemp
+            Return objMemento
         Catch ex As Exception
-            Dim ObjetoException As String
+            Dim strMensaje As String
             Using outputStrEx As New StringWriter(CultureInfo.CurrentCulture)
                 outputStrEx.WriteLine("----")
                 outputStrEx.WriteLine("{0,-16} [{1}]", "Fecha local ", DateTime.Now.ToString("F", CultureInfo.CurrentCulture))
@@ -286,12 +285,12 @@ Public Class UC_AjustesDeFormato
                 End If
                 outputStrEx.WriteLine("/ Eof")
                 outputStrEx.Flush()
-                ObjetoException = outputStrEx.ToString()
+                strMensaje = outputStrEx.ToString()
             End Using
-            My.Application.WriteEntryError(ObjetoException)
+            My.Application.WriteEntryError(strMensaje)
             ' This path is the same as when saving. Nothing is returned on failure, so a restore
             ' at start-up propagates this exception.
-            Throw New Exception(ObjetoException, ex)
+            Throw New Exception(strMensaje, ex)
         End Try
     End Function
 #End Region

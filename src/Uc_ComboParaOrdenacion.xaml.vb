@@ -17,10 +17,8 @@ Partial Public Class Uc_ComboParaOrdenacion
     ''' Rellena los combos de selección con los valores del objeto
     Private Sub InicializarElComponente()
         Me.ComboBoxOrdenarPor.Items.Clear()
-        Dim enumerationType = GetType(LayerModelo.OrdenarFotosPorE)
-        For Each item As String In [Enum].GetNames(enumerationType)
-            Dim el_objeto As Object = item
-            Me.ComboBoxOrdenarPor.Items.Add(el_objeto)
+        For Each item As String In [Enum].GetNames(GetType(LayerModelo.OrdenarFotosPorE))
+            Me.ComboBoxOrdenarPor.Items.Add(item)
         Next
         ' Index 3 assumes OrdenarFotosPorE has at least four names. Otherwise no sort field is
         ' selected.
@@ -28,10 +26,8 @@ Partial Public Class Uc_ComboParaOrdenacion
         Me.ComboBoxOrdenarPor.IsEditable = False
         ComboBoxAscendenteDescendente.Items.Clear()
 
-        Dim enumerationType2 = GetType(LayerModelo.SortOrderE)
-        For Each item As String In [Enum].GetNames(enumerationType2)
-            Dim el_objeto As Object = item
-            ComboBoxAscendenteDescendente.Items.Add(el_objeto)
+        For Each item As String In [Enum].GetNames(GetType(LayerModelo.SortOrderE))
+            ComboBoxAscendenteDescendente.Items.Add(item)
         Next
 
 

@@ -357,11 +357,9 @@ Partial Public Class Uc_FormatoFechaHora : Inherits UserControl
             Dim claveMemento As String = Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
             ' The key is this class's name, the same one the Memento getter stores, so renaming
             ' the class makes earlier saved settings unreachable.
-            Dim memento As FormatoFechaHoraMemento = caretaker.LeerDatosDeIni(claveMemento)
-
 
             ' Devolver el Memento generado
-            Return memento
+            Return caretaker.LeerDatosDeIni(claveMemento)
         End Get
 
         Set(value As FormatoFechaHoraMemento)
