@@ -428,10 +428,7 @@ Public Class Uc_00MainAplicacion
             Dim cargador As LayerModelo.ItemUnaImagenCargaDatosDirectorTask = Me.ObjCargador, fuente As CancellationTokenSource = Me.SourceCancellationToken
             ' ExecuteTrabajo runs on a thread pool thread. The code after the Await resumes on the
             ' UI thread, and the Clear and Add calls on the bound collection need that.
-            Await Task.Run(Function() As List(Of LayerModelo.ItemUnaImagen)
-                                            cargador.ExecuteTrabajo()
-                                            Return cargador.ListaItemUnaImagenFinal
-                                        End Function)
+            Await Task.Run(Sub() cargador.ExecuteTrabajo())
             ' The outcome comes from ObjCargador.TaskStatus, which the loader sets itself, not
             ' from the status of the awaited Task.Run task.
             Select Case cargador.TaskStatus

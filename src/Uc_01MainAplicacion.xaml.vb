@@ -259,10 +259,7 @@ Class Uc_01MainAplicacion
 
             ' The loader runs on a thread-pool thread to keep the UI responsive. Code after the
             ' Await continues on the UI thread, so it can touch controls and the collection.
-            Await Task.Run(Function()
-                                                                              cargador.ExecuteTrabajo()
-                                                                              Return cargador.ListaItemUnaImagenFinal
-                                                                          End Function)
+            Await Task.Run(Sub() cargador.ExecuteTrabajo())
 
             ' The outcome is read from the loader's own TaskStatus property, not from the awaited
             ' task.

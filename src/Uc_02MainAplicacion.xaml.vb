@@ -71,11 +71,7 @@ Class Uc_02MainAplicacion
         'Este simplemente captura y traslada el texto, El problema esta en el control que lo recibe
         Try
 
-            Await Task.Run(Function()
-
-                                                                                                           cargador.ExecuteTrabajo()
-                                                                                                           Return cargador.ListaItemUnaImagenFinal
-                                                                                                       End Function)
+            Await Task.Run(Sub() cargador.ExecuteTrabajo())
 
             ' The branch follows the status the loader records, not the awaited Task, which
             ' finishes normally unless ExecuteTrabajo itself throws.
